@@ -148,16 +148,16 @@ Public Class Connect
         ' constructor throw.
         Select Case Control.Id
             Case "ButtonCfg"
-                Icon = New Bitmap(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) & "\Config.png")
+                Icon = New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "Config.png"))
                 Return PictureDispConverter.ToIPictureDisp(DirectCast(Icon, System.Drawing.Image))
             Case "ButtonSearch"
-                Custom = New Bitmap(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) & "\ObsalinSearch.png")
+                Custom = New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinSearch.png"))
                 Return PictureDispConverter.ToIPictureDisp(DirectCast(Custom, System.Drawing.Image))
             Case "ButtonTransfer"
-                Custom1 = New Bitmap(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) & "\ObsalinArchive.png")
+                Custom1 = New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinArchive.png"))
                 Return PictureDispConverter.ToIPictureDisp(DirectCast(Custom1, System.Drawing.Image))
             Case Else
-                Custom2 = New Bitmap(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) & "\ObsalinAutoArchive.png")
+                Custom2 = New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinAutoArchive.png"))
                 Return PictureDispConverter.ToIPictureDisp(DirectCast(Custom2, System.Drawing.Image))
         End Select
     End Function
@@ -210,7 +210,6 @@ Public Class Connect
 #Region "API Declarations"
 
     'API to get value from ini
-    Private Declare Auto Function GetPrivateProfileString Lib "kernel32" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As System.Text.StringBuilder, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
 
 
 #End Region

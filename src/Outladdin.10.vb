@@ -11,7 +11,7 @@ Imports Microsoft.Office.Interop
 Partial Public Class Outladdin
 
 #Region "Definition items"
-    Private Sub objMailItems_ItemAdd(ByVal Item As Object)
+    Private Sub objMailItems_ItemAdd(ByVal Item As Object) Handles objMailItems.ItemAdd
         Dim k As OSVERSIONINFO
         Dim bIsMappedArchive As Boolean
         Dim nResult As Integer

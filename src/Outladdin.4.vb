@@ -3,10 +3,6 @@ Imports Microsoft.Office.Interop
 Partial Public Class Outladdin
 
 #Region "CodeFromOtherParts"
-    ''' <summary>
-    ''' VBByRefStr lets the API write the path straight into the passed string.
-    ''' </summary>
-    Private Declare Function GetTempPathA Lib "kernel32" (ByVal intBuf As Integer, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef TempPath As String) As Integer
 
 #End Region
 

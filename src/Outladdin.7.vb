@@ -4,7 +4,6 @@ Imports desktop
 
 Partial Public Class Outladdin
 
-    Private Declare Function GetPrivateProfileStringA Lib "kernel32" (ByVal lpIniSectionName As String, ByVal lpIniKeyName As String, ByVal lpIniDefault As String, ByVal lpIniReturnedString As String, ByVal nSize As Int32, ByVal lpIniFileName As String) As Int32
 
     Private Function GetPPS(ByVal IniFile As String, ByVal IniSection As String, ByVal IniKey As String, ByRef ReturnStr As String)
 

@@ -321,18 +321,9 @@ EndOfLoop:
 
     Private OutlookApplication_definst As Outlook.Application
 
-    Private Declare Function GetVersionEx Lib "kernel32" Alias "GetVersionExA" (ByRef lpVersionInformation As OSVERSIONINFO) As Integer
-    Private Declare Function GetTempPathA Lib "kernel32" (ByVal intBuf As Integer, ByVal TempPath As String) As Integer
     Private Declare Function ShellExecute Lib "Shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
-    Private Declare Sub GetLocalTime Lib "kernel32.dll" (ByRef lpSystemTime As SYSTEMTIME)
     Private Declare Function GetLastError Lib "kernel32.dll" () As Integer
     Private Declare Function MessageBoxA Lib "user32" (ByVal hWnd As Integer, ByVal lpstr1 As String, ByVal lpStr2 As String, ByVal lpdwType As Integer) As Short
-    Public Declare Function SetWindowPos Lib "user32" (ByVal hWnd As Integer, ByVal hWndInsertAfter As Integer, ByVal x As Integer, ByVal Y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Integer
-    Private Declare Function GetVersion Lib "kernel32" () As Integer
-    Private Declare Function SetSystemParametersInfoA Lib "user32" Alias "SystemParametersInfoA" (ByVal UiAction As Integer, ByVal UiParam As Integer, ByVal pvParam As Integer, ByVal flag As Integer) As Boolean
 
-    Private Declare Function GetSystemParametersInfoA Lib "user32" Alias "SystemParametersInfoA" (ByVal UiAction As Integer, ByVal UiParam As Integer, ByRef pvParam As Integer, ByVal flag As Integer) As Boolean
-    Public Declare Function GetProfileString Lib "kernel32" Alias "GetProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer) As Integer
-    Private Declare Function GetPrivateProfileStringA Lib "kernel32" (ByVal lpIniSectionName As String, ByVal lpIniKeyName As String, ByVal lpIniDefault As String, ByVal lpIniReturnedString As String, ByVal nSize As Integer, ByVal lpIniFileName As String) As Integer
 
 End Class
