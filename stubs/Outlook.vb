@@ -42,6 +42,28 @@ Namespace Microsoft.Office.Interop.Outlook
         olSmtpAddressEntry = 30
     End Enum
 
+    ''' <summary>Outlook's collections: counted and indexed from 1.</summary>
+    Public MustInherit Class OutlookCollection(Of T)
+        Implements IEnumerable
+        Friend ReadOnly List As New List(Of T)
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return List.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As T
+            Get
+                Return List(Index - 1)
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return List.ToArray().GetEnumerator()
+        End Function
+    End Class
+
     Public Class Application
         Private ReadOnly session As [NameSpace]
         Private ReadOnly explorer As New Explorer()
@@ -100,9 +122,8 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Items
-        Implements IEnumerable
+        Inherits OutlookCollection(Of MailItem)
         Private ReadOnly folder As MAPIFolder
-        Private ReadOnly list As New List(Of MailItem)
 
         Public Event ItemAdd(ByVal Item As Object)
 
@@ -110,34 +131,18 @@ Namespace Microsoft.Office.Interop.Outlook
             Me.folder = Folder
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As MailItem
-            Get
-                Return list(Index - 1)
-            End Get
-        End Property
-
         ''' <summary>Files the item in this folder, taking it out of its old one, and raises ItemAdd.</summary>
         Public Function Add(ByVal Item As MailItem) As MailItem
             If Item.Parent IsNot Nothing Then Item.Parent.Items.Remove(Item)
             Item.Parent = folder
-            list.Add(Item)
+            List.Add(Item)
             RaiseEvent ItemAdd(Item)
             Return Item
         End Function
 
         Friend Sub Remove(ByVal Item As MailItem)
-            list.Remove(Item)
+            List.Remove(Item)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.ToArray().GetEnumerator()
-        End Function
     End Class
 
     Public Class Explorer
@@ -166,24 +171,7 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Selection
-        Implements IEnumerable
-        Friend ReadOnly List As New List(Of Object)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Object
-            Get
-                Return List(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.ToArray().GetEnumerator()
-        End Function
+        Inherits OutlookCollection(Of Object)
     End Class
 
     Public Class MailItem
@@ -278,33 +266,16 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Recipients
-        Implements IEnumerable
-        Private ReadOnly list As New List(Of Recipient)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Recipient
-            Get
-                Return list(Index - 1)
-            End Get
-        End Property
+        Inherits OutlookCollection(Of Recipient)
 
         Public Function Add(ByVal Name As String) As Recipient
             Dim r As New Recipient(Name)
-            list.Add(r)
+            List.Add(r)
             Return r
         End Function
 
         Friend Function Names() As String()
-            Return list.ConvertAll(Function(r) r.Name).ToArray()
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.GetEnumerator()
+            Return List.ConvertAll(Function(r) r.Name).ToArray()
         End Function
     End Class
 
@@ -337,30 +308,13 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Attachments
-        Implements IEnumerable
-        Private ReadOnly list As New List(Of Attachment)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Attachment
-            Get
-                Return list(Index - 1)
-            End Get
-        End Property
+        Inherits OutlookCollection(Of Attachment)
 
         ''' <summary>Attaches a copy of the file at Source.</summary>
         Public Function Add(ByVal Source As String) As Attachment
             Dim a As New Attachment(System.IO.Path.GetFileName(Source), File.ReadAllBytes(Source))
-            list.Add(a)
+            List.Add(a)
             Return a
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return list.GetEnumerator()
         End Function
     End Class
 
