@@ -56,4 +56,74 @@ Public Class FunctionsTests
         Assert.Equal("Software\Wow6432Node\OBSALIN Digital\Obsalin32.1\Options", GetKeyFromProgIdWoW("OBSALIN.Professional"))
         Assert.Equal("", GetKeyFromProgIdWoW("OBSALIN.Enterprise"))
     End Sub
+
+    <Fact>
+    Public Sub GetActiveOBSALIN_PrefersProfessionalAndNeedsALoggedInUser()
+        Assert.Equal(0S, GetActiveOBSALIN())
+        SetUser(RootKey & "\Obsalin32.2\Options", "ActiveUser", "Office User")
+        Assert.Equal(2S, GetActiveOBSALIN())
+        Assert.Equal("ELOoffice", ELOproduct)
+        InstallClient()
+        Assert.Equal(1S, GetActiveOBSALIN())
+        Assert.Equal("ELOprofessional", ELOproduct)
+    End Sub
+
+    <Fact>
+    Public Sub GetActiveUser_NeedsAutosendUnlessTheButtonWasClicked()
+        InstallClient()
+        bAutoSaveBtnClicked = False
+        Assert.Equal("", GetActiveUser())
+        SetUser(OutlKey, "Autosend", "0")
+        SetMachine("Software\WoW6432Node\OBSALIN Digital\ObsalinOutl", "Autosend", "1")
+        Assert.Equal("", GetActiveUser())
+        Registry.CurrentUser.OpenSubKey(OutlKey, True).DeleteValue("Autosend")
+        Assert.Equal("Test User", GetActiveUser())
+        bAutoSaveBtnClicked = True
+        SetUser(OutlKey, "Autosend", "0")
+        Assert.Equal("Test User", GetActiveUser())
+        bAutoSaveBtnClicked = False
+    End Sub
+
+    <Fact>
+    Public Sub GetActiveUser_ReadsOwnregAndOutlModeUserFirst()
+        InstallClient()
+        bAutoSaveBtnClicked = True
+        SetMachine("Software\WoW6432Node\OBSALIN Digital\ObsalinOutl", "Ownreg", "n")
+        SetMachine("Software\WoW6432Node\OBSALIN Digital\ObsalinOutl", "OutlMode", "7")
+        GetActiveUser()
+        Assert.Equal(0S, OwnReg)
+        Assert.Equal(7S, OutlMode)
+        Assert.Equal("Professional", TypeName(myObsalin))
+        SetUser(OutlKey, "Ownreg", "j")
+        SetUser(OutlKey, "OutlMode", "0")
+        GetActiveUser()
+        Assert.Equal(1S, OwnReg)
+        Assert.Equal(1S, OutlMode)
+        bAutoSaveBtnClicked = False
+    End Sub
+
+    <Fact>
+    Public Sub GetActiveUser_NoUserGivesNoClient()
+        bAutoSaveBtnClicked = True
+        myObsalin = Nothing
+        Assert.True(GetActiveUser() = "")
+        Assert.Null(myObsalin)
+        bAutoSaveBtnClicked = False
+    End Sub
+
+    <Fact>
+    Public Sub MakeFileName_ReplacesWhatFileNamesCannotHold()
+        ' Characters outside the ANSI code page become "?", and so "X".
+        Assert.Equal("ZaXóXX_ a_b_c_d_e_fX_g_h.txt", New Outladdin().MakeFileName("Zażółć: a/b\c<d>e*f?""g|h.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub CollectAttachments_ListsTheAttachmentsAboveALine()
+        Dim app As New Microsoft.Office.Interop.Outlook.Application("Test User")
+        Dim rule As String = "------------------------------------------------------------" & vbCrLf & vbCrLf
+        Dim two = Mail(app, Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderInbox, "Offer", "Anna Berg", {}, "a.pdf", "b.txt")
+        Dim none = Mail(app, Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderInbox, "Note", "Anna Berg", {})
+        Assert.Equal("Attachments:          a.pdf" & vbCrLf & "                      b.txt" & vbCrLf & rule, New Outladdin().CollectAttachments(two))
+        Assert.Equal("Attachments:          " & vbCrLf & rule, New Outladdin().CollectAttachments(none))
+    End Sub
 End Class

@@ -96,10 +96,10 @@ Public Class LoadTests
         SetUser(ConfigKey, "Debug", "1")
         Dim logFile As String = Path.Combine(Path.GetTempPath(), "ObsalinAddin.log")
         File.Delete(logFile)
-        Dim message = AnswerMessage(DialogResult.OK)
+        Dim messages = AnswerMessages(DialogResult.OK)
         Dim addin = Load()
         Try
-            Assert.Equal("OBSALIN Message", message())
+            Assert.Contains(logFile, messages.Single())
             addin.OnDisconnection(Extensibility.ext_DisconnectMode.ext_dm_HostShutdown, Nothing)
         Finally
             ' The add-in keeps its log open for the life of the process.
