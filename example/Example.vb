@@ -44,22 +44,6 @@ Module Program
     End Sub
 End Module
 
-''' <summary>The ribbon control that a callback receives.</summary>
-Class RibbonControl
-    Implements IRibbonControl
-    Private ReadOnly controlId As String
-
-    Public Sub New(ByVal id As String)
-        controlId = id
-    End Sub
-
-    Public ReadOnly Property Id As String Implements IRibbonControl.Id
-        Get
-            Return controlId
-        End Get
-    End Property
-End Class
-
 ''' <summary>Outlook's main window: the add-in's ribbon group, the folders and their mail, a Send button.</summary>
 Class ExplorerWindow
     Inherits Form

@@ -1,5 +1,5 @@
 ' Stand-in for the Office host types (Microsoft.Office.Core) that EllaNo uses: the ribbon interfaces
-' the host calls and hands in, and the host's language setting. Office itself is not rebuilt.
+' the host calls and the controls it hands in, and the host's language setting. Office itself is not rebuilt.
 Namespace Microsoft.Office.Core
 
     Public Interface IRibbonExtensibility
@@ -9,6 +9,17 @@ Namespace Microsoft.Office.Core
     Public Interface IRibbonControl
         ReadOnly Property Id As String
     End Interface
+
+    ''' <summary>The control that Office hands to a ribbon callback.</summary>
+    Public Class RibbonControl
+        Implements IRibbonControl
+
+        Public Sub New(ByVal Id As String)
+            Me.Id = Id
+        End Sub
+
+        Public ReadOnly Property Id As String Implements IRibbonControl.Id
+    End Class
 
     Public Enum MsoAppLanguageID
         msoLanguageIDInstall = 1

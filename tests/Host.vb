@@ -122,21 +122,6 @@ Friend Module Host
         Return New RibbonControl(id)
     End Function
 
-    Private Class RibbonControl
-        Implements IRibbonControl
-        Private ReadOnly controlId As String
-
-        Public Sub New(ByVal id As String)
-            controlId = id
-        End Sub
-
-        Public ReadOnly Property Id As String Implements IRibbonControl.Id
-            Get
-                Return controlId
-            End Get
-        End Property
-    End Class
-
     Private ReadOnly Answers As New List(Of System.Windows.Forms.Timer)
     Private ReadOnly Unanswered As New List(Of String)
     Private Guard As System.Windows.Forms.Timer
