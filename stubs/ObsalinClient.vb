@@ -20,14 +20,17 @@ Namespace Obsalin
         ' Documents may be filed from level 1 on; the archive has six levels below its top.
         Public Const MinDocLevel As Integer = 1
         Public Const ArchiveDepth As Integer = 6
-        ' Options by number: 2 the archive printer, 3 the mail mask name, 4 to 6
-        ' the 1-based fields for sender, recipients and Outlook entry id, 13 the mask of new registers.
+        ' Options by number: 2 the archive printer, 3 the mail mask name, 4 to 6 the 1-based fields
+        ' for sender, recipients and Outlook entry id, 13 the mask of new registers.
         Public ReadOnly Options As New Dictionary(Of Integer, String) From {{2, "OBSALIN TIFF Printer"}, {3, "Email"}, {4, "1"}, {5, "2"}, {6, "3"}, {13, "0"}}
         ' Masks by number: the name, then the names of its index fields.
         Public ReadOnly Masks As String()() = {New String() {"Free entry"}, New String() {"Email", "From", "To", "EntryID"}, New String() {"Contact", "Name"}}
         ' Document types by file extension; any other file gets the type the caller names.
         Public ReadOnly DocTypes As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase) From {{"msg", 255}, {"txt", 256}, {"html", 257}, {"mht", 258}, {"pdf", 259}}
         Public Const DocumentType As Integer = 254
+        ' The client's version, as each edition counts it.
+        Public Const ProfessionalVersion As Integer = 900000
+        Public Const OfficeVersion As Integer = 900000000
     End Module
 
     <ProgId("OBSALIN.Professional")>
@@ -35,7 +38,7 @@ Namespace Obsalin
         Inherits Client
 
         Public Sub New()
-            MyBase.New("Obsalin32.1", 900000)
+            MyBase.New("Obsalin32.1", ProfessionalVersion)
         End Sub
     End Class
 
@@ -44,7 +47,7 @@ Namespace Obsalin
         Inherits Client
 
         Public Sub New()
-            MyBase.New("Obsalin32.2", 900000000)
+            MyBase.New("Obsalin32.2", OfficeVersion)
         End Sub
     End Class
 
