@@ -58,7 +58,8 @@ Friend Class ConfigFrm
             box.Checked = Setting(ConfigKey, box.Name) = "1"
         Next
         For Each box As TextBox In NamedTexts()
-            If Setting(ConfigKey, box.Name) <> "" Then box.Text = Setting(ConfigKey, box.Name)
+            Dim s As String = Setting(ConfigKey, box.Name)
+            If s <> "" Then box.Text = s
         Next
     End Sub
 
@@ -67,8 +68,9 @@ Friend Class ConfigFrm
     ''' read it back.
     ''' </summary>
     Private Sub OKButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OKButton.Click
-        For i As Integer = 0 To 8
-            If SaveModes()(i).Checked Then SetKeyValue(HKEY_CURRENT_USER, OutlKey, "OutlMode", CStr(i + 1), REG_SZ)
+        Dim modes As RadioButton() = SaveModes()
+        For i As Integer = 0 To modes.Length - 1
+            If modes(i).Checked Then SetKeyValue(HKEY_CURRENT_USER, OutlKey, "OutlMode", CStr(i + 1), REG_SZ)
         Next
         Store(OutlKey, "Ownreg", OwnIndex)
         Store(OutlKey, "QueryDest", ManualTarget)
