@@ -272,8 +272,9 @@ Partial Public Class Outladdin
                         End If
 
                         If bDebugMode Then dfile.WriteLine("Get SenderName")
-                        ' Errors while reading sender fields are ignored here; MyObsalinDest is preset
-                        ' to "" so a failed read falls back to UnKnown.
+                        ' Errors while reading sender fields are ignored here; MyObsalinDest and
+                        ' myObsalinName are preset to "" so a failed read falls back to UnKnown or to
+                        ' the current user.
                         On Error Resume Next
                         MyObsalinDest = ""
                         MyObsalinDest = Item.SenderName
@@ -281,6 +282,7 @@ Partial Public Class Outladdin
                             MyObsalinDest = UnKnown
                         End If
                         If bDebugMode Then dfile.WriteLine("MyObsalinDest = " & MyObsalinDest)
+                        myObsalinName = ""
                         myObsalinName = Item.ReceivedByName
                         If myObsalinName = "" Then
                             myObsalinName = objNS.CurrentUser.Name
@@ -291,13 +293,20 @@ Partial Public Class Outladdin
                 Else
                     ' No click on the autosave button
                     ' It can be an sended or received mail
+                    ' A post item has no Recipients, so rec stays Nothing.
+                    On Error Resume Next
                     rec = Item.Recipients
                     If bDebugMode Then dfile.WriteLine("Access to Recipients allowed")
                     On Error GoTo 0
 
                     ' On the folder-event path the first recipient is used as destination and the
-                    ' profile user as name, for sent and received mail alike.
-                    MyObsalinDest = rec(1).Name
+                    ' profile user as name, for sent and received mail alike. Without a recipient
+                    ' the destination is UnKnown.
+                    If rec Is Nothing OrElse rec.Count = 0 Then
+                        MyObsalinDest = UnKnown
+                    Else
+                        MyObsalinDest = rec(1).Name
+                    End If
                     MyObsalinDest = Replace(MyObsalinDest, "'", "")
 
                     myObsalinName = objNS.CurrentUser.Name

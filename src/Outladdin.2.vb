@@ -1121,6 +1121,7 @@ RECI_DONE:
 
                             End If
 CONTINUE_ATT_LOOP:
+                        On Error GoTo -1
                         Next
 
                         On Error Resume Next
@@ -1188,9 +1189,8 @@ CONTINUE_ATT_LOOP:
                         AttachmentRes = 1
                     End If
 
-                    ' Only a negative AddPostboxFile result counts as failure here. A result of 0
-                    ' goes on to the archive transfer just like 1.
-                    If AttachmentRes < 0 Then
+                    ' Only a result of 1 from AddPostboxFile counts as success here, as in SaveItem.
+                    If AttachmentRes <> 1 Then
                         bDelItem = False
                         x = MsgBox(OL_ErrorMoveToMailbox & ": " & TempPath1 & ", " & PrintFile, , "OBSALIN")
                     Else
@@ -1281,7 +1281,6 @@ CONTINUE_ATT_LOOP:
                                                 If bDebugMode Then dfile.WriteLine("Try to write ELOarchived field for save button")
                                                 On Error Resume Next
                                                 If bDebugMode Then dfile.WriteLine("Write field ObsalinArchived")
-                                                On Error GoTo 0
                                                 ID = myObsalin.GetEntryId(-2)
                                                 GuidStr = myObsalin.GetGuidFromObj(ID)
                                                 If bDebugMode Then dfile.WriteLine("Obsalin guid=" & GuidStr)
@@ -1421,6 +1420,7 @@ CONTINUE_ATT_LOOP:
                                             AttCount = AttCount + 1
                                         End If
 NEXT_INSERT_ATT:
+                                    On Error GoTo -1
                                     Next
 
                                     On Error Resume Next
@@ -1650,6 +1650,7 @@ NEXT_INSERT_ATT:
                                         End If
                                     End If
 NEXT_TAKE_ATT:
+                                On Error GoTo -1
                                 Next
 
                                 On Error Resume Next

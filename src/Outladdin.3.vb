@@ -39,7 +39,7 @@ Partial Public Class Outladdin
             Exit Sub
         End If
         ' An empty option 3 means no search form is configured, so the client's "Email" form is
-        ' used, or form 0 when that name is not found (negative lookup).
+        ' used. A form name that is not found (negative lookup) gives form 0.
         sMaskName = myObsalin.QueryOption(3)
         If sMaskName = "" Then
             If bDebugMode Then dfile.WriteLine("ObsalinMaskId=Search for Email mask")
@@ -51,6 +51,7 @@ Partial Public Class Outladdin
         Else
             If bDebugMode Then dfile.WriteLine("OutlMask SearchMask= " + sMaskName)
             iShortHelp = myObsalin.LookupMaskName(sMaskName)
+            If iShortHelp < 0 Then iShortHelp = 0
         End If
         myObsalin.PrepareObject(0, 0, iShortHelp)
         ' A result of 1 runs the search, 2 only minimizes the archive client, and any other value

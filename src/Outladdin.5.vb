@@ -160,7 +160,7 @@ Partial Public Class Outladdin
             If InStr(UCase(out), "EX:") = 1 Then
                 If Not (InStr(out, "@") > 0) Then
                     objAE = .Recipients.Item(Index).AddressEntry.Fields(&H39FE001E)
-                    smtpaddress = objAE
+                    smtpaddress = objAE.Value
                 Else
                     smtpaddress = ""
                 End If

@@ -99,11 +99,12 @@ Partial Public Class Outladdin
         If bDebugMode = True Then dfile.WriteLine(Str(Now.ToOADate) + " Start read Bigini")
         ' This value picks the ini section for every caption below. The per-user Macros Language
         ' entry is used first, and the [System] Language entry of the ini file is read only when
-        ' it is empty.
-        sLanguage = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\Macros", "Language")
-        If sLanguage = "" Then
-            OBSALINReadBigIni(inifile, "System", "Language", sLanguage)
+        ' it is empty. When neither names one, the install language found above stays.
+        buf = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\Macros", "Language")
+        If buf = "" Then
+            OBSALINReadBigIni(inifile, "System", "Language", buf)
         End If
+        If buf <> "" Then sLanguage = buf
         If bDebugMode = True Then dfile.WriteLine("Language = " & sLanguage)
         OBSALINReadBigIni(inifile, "System", "Prefer", ObsalinTitle)
         If bDebugMode = True Then dfile.WriteLine("Prefer = " & ObsalinTitle)

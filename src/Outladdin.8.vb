@@ -101,7 +101,7 @@ Partial Public Class Outladdin
                     Kill(SndFilFull)
                     If Err.Number Then MsgBox(sErrDelete & ": " & SndFilFull)
                     Err.Clear()
-                    On Error Resume Next
+                    On Error GoTo 0
                 End If
                 ' The recipient limit is not checked for post items or S/MIME messages.
                 If TypeName(OutlItem) <> "PostItem" Then
@@ -164,7 +164,7 @@ Partial Public Class Outladdin
                 Kill(myTempName)
                 If Err.Number Then MsgBox(sErrDelete & ": " & myTempName)
                 Err.Clear()
-                On Error Resume Next
+                On Error GoTo 0
             End If
             If myObsalinVers = 3 Or myObsalinVers = 9 Then
                 If TypeName(OutlItem) <> "PostItem" Then
@@ -273,7 +273,7 @@ Partial Public Class Outladdin
             ' assigned.
             If TypeName(OutlItem) = "PostItem" Then
                 If bDebugMode Then dfile.WriteLine("TypeName = PostItem -> Recipient = " & objNS.CurrentUser.Name.ToString)
-                myReciStr = objNS.CurrentUser.ToString
+                myReciStr = objNS.CurrentUser.Name.ToString
             Else
                 myReci = OutlItem.Recipients
                 myReciStr = ""
@@ -478,7 +478,6 @@ Partial Public Class Outladdin
                                                 If bDebugMode Then dfile.WriteLine("Try to write ELOarchived field for save button")
                                                 On Error Resume Next
                                                 If bDebugMode Then dfile.WriteLine("Write field ObsalinArchived")
-                                                On Error GoTo 0
 
                                                 Functions.ID = myObsalin.GetEntryId(-2)
                                                 dummyGuid = myObsalin.GetGuidFromObj(Functions.ID)
@@ -525,7 +524,6 @@ Partial Public Class Outladdin
                                                 If bDebugMode Then dfile.WriteLine("Try to write ELOarchived field for save button")
                                                 On Error Resume Next
                                                 If bDebugMode Then dfile.WriteLine("Write field ObsalinArchived")
-                                                On Error GoTo 0
 
                                                 Functions.ID = myObsalin.GetEntryId(-2)
                                                 dummyGuid = myObsalin.GetGuidFromObj(Functions.ID)
@@ -575,10 +573,10 @@ Partial Public Class Outladdin
                     End If
                 End If
 
-                If Not TypeName(OutlItem) = "ReportItem" Then
+                If Not TypeName(OutlItem) = "ReportItem" And Not TypeName(OutlItem) = "PostItem" Then
                     ' References are added only when there is more than one recipient and ObsalinName
-                    ' is still set. The loop starts at 2, so the first recipient never gets a
-                    ' reference here.
+                    ' is still set; report and post items have none. The loop starts at 2, so the
+                    ' first recipient never gets a reference here.
                     If myReci.Count > 1 And ObsalinName <> "" Then
                         If bDebugMode Then dfile.WriteLine("Get IgnoreAdditionalRecipients")
                         If Not (ConfigFrm.IgnoreAdditionalRecipients.CheckState = CheckState.Checked) Then
@@ -727,6 +725,7 @@ endfunc:
 
                     Kill(TempFolder & "OBSALIN_" & myFil)
 attend:
+                On Error GoTo -1
                 Next
                 On Error Resume Next
 
@@ -822,7 +821,7 @@ attend:
                     If bDebugMode Then dfile.WriteLine("AddPostboxFile: " + TempFolder + "OBSALIN_" + myFil)
                     If myObsalin.AddPostboxFile(TempFolder + "OBSALIN_" + myFil) <> 1 Then
                         bDelItem = False
-                        MsgBox(OL_ErrorMoveToMailbox & ": " & myTempName & ", " & FnlUrl, MsgBoxStyle.OkOnly, "OBSALIN")
+                        MsgBox(OL_ErrorMoveToMailbox & ": " & TempFolder & "OBSALIN_" & myFil & ", " & FnlUrl, MsgBoxStyle.OkOnly, "OBSALIN")
                     End If
 
                     Kill(TempFolder + "OBSALIN_" + myFil)
@@ -845,6 +844,7 @@ attend:
                     myUpl = myObsalin.GetEntryId(-2)
                     myChooser = myObsalin.AddLink(myDist, myUpl)
 attend2:
+                On Error GoTo -1
                 Next
                 On Error Resume Next
 

@@ -127,7 +127,7 @@ Partial Public Class Outladdin
                 If TmpNr > 1 Then
                     i = TmpNr
                 Else
-                    If myObsalin.QueryOption(13) = "ERROR" Then
+                    If myObsalin.QueryOption(13) = "ERROR" Or myObsalin.QueryOption(13) = "Error" Then
                         MaskNo = 0
                     Else
                         MaskNo = CShort(myObsalin.QueryOption(13))
@@ -135,7 +135,11 @@ Partial Public Class Outladdin
                     myObsalin.PrepareObjectEx(0, iLevel, MaskNo)
                     myObsalin.ObjShort = TmpStruct(iLevel)
                     myObsalin.ObjIndex = "#" & i
-                    Call myObsalin.UpdateObject
+                    If (myObsalin.UpdateObject) < 0 Then
+                        MsgBox(OL_ErrorCreateIndexX & " " & TmpStruct(iLevel))
+                        CreateDestParent = -99
+                        Exit Function
+                    End If
                     ' The new entry becomes the parent for the next level. After the loop iLevel
                     ' is one past the last segment, the same value GetLevels gives in the other
                     ' branch.

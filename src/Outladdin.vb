@@ -24,6 +24,7 @@ Partial Public Class Outladdin
         End If
         If bDebugMode Then
             dfile.WriteLine("Close log file")
+            dfile.Close()
         End If
 
 

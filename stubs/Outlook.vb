@@ -122,7 +122,7 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Items
-        Inherits OutlookCollection(Of MailItem)
+        Inherits OutlookCollection(Of OutlookItem)
         Private ReadOnly folder As MAPIFolder
 
         Public Event ItemAdd(ByVal Item As Object)
@@ -132,7 +132,7 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
 
         ''' <summary>Files the item in this folder, taking it out of its old one, and raises ItemAdd.</summary>
-        Public Function Add(ByVal Item As MailItem) As MailItem
+        Public Function Add(ByVal Item As OutlookItem) As OutlookItem
             If Item.Parent IsNot Nothing Then Item.Parent.Items.Remove(Item)
             Item.Parent = folder
             List.Add(Item)
@@ -140,7 +140,7 @@ Namespace Microsoft.Office.Interop.Outlook
             Return Item
         End Function
 
-        Friend Sub Remove(ByVal Item As MailItem)
+        Friend Sub Remove(ByVal Item As OutlookItem)
             List.Remove(Item)
         End Sub
     End Class
@@ -148,9 +148,12 @@ Namespace Microsoft.Office.Interop.Outlook
     Public Class Explorer
         Private ReadOnly selected As New Selection()
 
+        ''' <summary>A new collection at each call, as in Outlook; an item deleted since is no longer selected.</summary>
         Public ReadOnly Property Selection As Selection
             Get
-                Return selected
+                Dim current As New Selection()
+                current.List.AddRange(selected.List.Where(Function(i) DirectCast(i, OutlookItem).Parent IsNot Nothing))
+                Return current
             End Get
         End Property
 
@@ -174,21 +177,20 @@ Namespace Microsoft.Office.Interop.Outlook
         Inherits OutlookCollection(Of Object)
     End Class
 
-    Public Class MailItem
+    ''' <summary>What a mail and a post have in common; Outlook itself has no such type.</summary>
+    Public MustInherit Class OutlookItem
         Public Property Subject As String = ""
         Public Property Body As String = ""
         Public Property BodyFormat As OlBodyFormat = OlBodyFormat.olFormatPlain
-        Public Property MessageClass As String = "IPM.Note"
+        Public Property MessageClass As String
         Public Property CreationTime As Date = Now
         ''' <summary>Outlook gives 1 January 4501 for an item that was never received.</summary>
         Public Property ReceivedTime As Date = #1/1/4501#
         Public Property SenderName As String = ""
         Public Property SenderEmailAddress As String = ""
         Public Property SenderEmailType As String = "SMTP"
-        Public Property ReceivedByName As String = ""
         Public ReadOnly Property EntryID As String = Guid.NewGuid().ToString("N").ToUpperInvariant()
         Public Property Parent As MAPIFolder
-        Public ReadOnly Property Recipients As New Recipients()
         Public ReadOnly Property Attachments As New Attachments()
         Public ReadOnly Property PropertyAccessor As New PropertyAccessor()
         Public Property Saved As Boolean
@@ -213,7 +215,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Private Function AsText() As String
             Dim s As New StringBuilder()
             s.AppendLine("From: " & SenderName & If(SenderEmailAddress = "", "", " <" & SenderEmailAddress & ">"))
-            s.AppendLine("To: " & String.Join("; ", Recipients.Names()))
+            AppendAddressees(s)
             s.AppendLine("Subject: " & Subject)
             If ReceivedTime.Year < 4501 Then s.AppendLine("Received: " & ReceivedTime.ToString("s"))
             For Each a As Attachment In Attachments
@@ -236,6 +238,24 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Sub Delete()
             If Parent IsNot Nothing Then Parent.Items.Remove(Me)
             Parent = Nothing
+        End Sub
+
+        Protected Overridable Sub AppendAddressees(ByVal s As StringBuilder)
+        End Sub
+    End Class
+
+    Public Class MailItem
+        Inherits OutlookItem
+
+        Public Sub New()
+            MessageClass = "IPM.Note"
+        End Sub
+
+        Public Property ReceivedByName As String = ""
+        Public ReadOnly Property Recipients As New Recipients()
+
+        Protected Overrides Sub AppendAddressees(ByVal s As StringBuilder)
+            s.AppendLine("To: " & String.Join("; ", Recipients.Names()))
         End Sub
 
         ''' <summary>Sends the mail: it is filed in the Sent Items folder of its session.</summary>
@@ -371,7 +391,13 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
     Public Class Inspectors
     End Class
+    ''' <summary>A post: an item without recipients.</summary>
     Public Class PostItem
+        Inherits OutlookItem
+
+        Public Sub New()
+            MessageClass = "IPM.Post"
+        End Sub
     End Class
     Public Class ContactItem
     End Class

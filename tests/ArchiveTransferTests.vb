@@ -69,6 +69,24 @@ Public Class ArchiveTransferTests
         Assert.Equal("No transfer", MyProject.Forms.ShowMsg.OlAtt.Text)
     End Sub
 
+    ' Names too long for the temporary folder: saving either attachment fails.
+    <Theory>
+    <InlineData("9", "Email/Inbox/Offer.msg", "Email/Inbox/Anna Berg/Invoice.msg")>
+    <InlineData("3", "Email/Inbox/Offer ( price.pdf ).pdf", "Email/Inbox/Anna Berg/Invoice ( price.pdf ).pdf")>
+    Public Sub Transfers_GoOnAfterAttachmentsThatCannotBeSaved(ByVal mode As String, ByVal transferred As String, ByVal autoTransferred As String)
+        Dim names = {New String("a"c, 246) & ".pdf", New String("b"c, 246) & ".pdf", "price.pdf"}
+        SetUser(OutlKey, "OutlMode", mode)
+        Dim addin = Start(Mail(app, Inbox, "Offer", "Anna Berg", {"Test User"}, names))
+        addin.ArchivTransfer(Control("ButtonTransfer"))
+        app.ActiveExplorer().ClearSelection()
+        app.ActiveExplorer().AddToSelection(Mail(app, Inbox, "Invoice", "Anna Berg", {"Test User"}, names))
+        addin.AutoTransfer(Control("ButtonAutoTransfer"))
+        Assert.Contains(transferred, Filed(folder))
+        Assert.Contains(autoTransferred, Filed(folder))
+        Assert.Contains("price.pdf", Info(folder, transferred))
+        Assert.Contains("price.pdf", Info(folder, autoTransferred))
+    End Sub
+
     <Fact>
     Public Sub Transfers_RefuseAnotherArchive()
         SetUser(ConfigKey, "CheckArchive", "1")

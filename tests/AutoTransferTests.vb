@@ -67,18 +67,22 @@ Public Class AutoTransferTests
         Assert.Equal({"Email/Inbox/Anna Berg/Offer.msg"}, Filed(folder))
     End Sub
 
-    <Fact>
-    Public Sub AutoTransfer_RefusesADocumentOnTheRegisterPath()
-        ' A mail named like the correspondent is filed in Email|Inbox first.
-        Dim addin = Start({"Email|Inbox"}, Mail(app, Inbox, "Anna Berg", "Carl Dorn", {"Test User"}))
-        Client().GotoId(Client().LookupIndex("|Email|Inbox"))
+    ' The document stands at the end of the register path, or within it (named like Email|Inbox).
+    <Theory>
+    <InlineData("Email|Inbox", "Anna Berg", False, "|Email|Inbox|Anna Berg. A document stands at this place.")>
+    <InlineData("Email", "Inbox", True, "Test User")>
+    Public Sub AutoTransfer_RefusesADocumentOnTheRegisterPath(ByVal register As String, ByVal subject As String, ByVal nameIndex As Boolean, ByVal refused As String)
+        If nameIndex Then SetUser(ConfigKey, "MyNameIndex", "1")
+        ' A mail named like a register on the path is filed first.
+        Dim addin = Start({register}, Mail(app, Inbox, subject, "Carl Dorn", {"Test User"}))
+        Client().GotoId(Client().LookupIndex("|" & register))
         addin.ArchivTransfer(Control("ButtonTransfer"))
         app.ActiveExplorer().ClearSelection()
         app.ActiveExplorer().AddToSelection(Mail(app, Inbox, "Offer", "Anna Berg", {"Test User"}))
         Dim messages = AnswerMessages(DialogResult.OK, 2)
         addin.AutoTransfer(Control("ButtonAutoTransfer"))
-        Assert.Equal({"The register could not be created: |Email|Inbox|Anna Berg. A document stands at this place.", "The target register could not be found or created."}, messages)
-        Assert.Equal({"Email/Inbox/Anna Berg.msg"}, Filed(folder))
+        Assert.Equal({"The register could not be created: " & refused, "The target register could not be found or created."}, messages)
+        Assert.Equal({register.Replace("|", "/") & "/" & subject & ".msg"}, Filed(folder))
     End Sub
 
     <Fact>

@@ -57,6 +57,19 @@ Public Class LoadTests
     End Sub
 
     <Fact>
+    Public Sub ReadIni_InstallLanguageWhenNeitherNamesOne()
+        Dim ini = Path.Combine(AddinFolder, "ObsalinMakro.ini")
+        Dim text = File.ReadAllText(ini)
+        Try
+            File.WriteAllText(ini, text.Replace("Language=ENGLISH", ""))
+            Load()
+            Assert.Equal("OBSALIN Outlook configuration", MyProject.Forms.ConfigFrm.Text)
+        Finally
+            File.WriteAllText(ini, text)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ShowConfigDlg_ShowsTheSettingsAndOKStoresThem()
         SetUser(ConfigKey, "AutoSendTarget", "Mail;Sent")
         SetUser(OutlKey, "OutlMode", "9")

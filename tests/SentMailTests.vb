@@ -27,6 +27,18 @@ Public Class SentMailTests
     End Sub
 
     <Fact>
+    Public Sub SentItems_WithoutRecipientsAreFiledUnderUnknown()
+        Start().Send()
+        Dim post As New Outlook.PostItem() With {.Subject = "Minutes", .Body = "Body of Minutes"}
+        app.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail).Items.Add(post)
+        Assert.Equal({"Email/Outbox/Unknown/Minutes.msg", "Email/Outbox/Unknown/Offer.msg"}, Filed(folder))
+        ' A post goes to the current user, and has no further recipients to refer to.
+        Dim index = Info(folder, "Email/Outbox/Unknown/Minutes.msg")
+        Assert.Contains("Field 1 To: Test User" & vbLf, index)
+        Assert.DoesNotContain("Reference:", index)
+    End Sub
+
+    <Fact>
     Public Sub SentMail_IsNotFiledWhenAutoSendIsOff()
         Dim offer = Start("Anna Berg")
         SetUser(ConfigKey, "AutoSend", "0")
