@@ -248,7 +248,8 @@ Partial Public Class Outladdin
                         End If
 
 
-                        If Item.Recipients.Count > 0 Then
+                        ' A post item has no recipients.
+                        If TypeName(Item) <> "PostItem" AndAlso Item.Recipients.Count > 0 Then
                             MyObsalinDest = Item.Recipients(1).Name
                             ' Single quotes are stripped from the recipient name.
                             MyObsalinDest = Replace(MyObsalinDest, "'", "")

@@ -67,6 +67,16 @@ Public Class AutoTransferTests
         Assert.Equal({"Email/Inbox/Anna Berg/Offer.msg"}, Filed(folder))
     End Sub
 
+    <Fact>
+    Public Sub AutoTransfer_FilesAPostFromSentItemsUnderUnknown()
+        Dim addin = Start({"Email|Outbox"})
+        Dim post As New Outlook.PostItem() With {.Subject = "Minutes", .Body = "Body of Minutes", .SenderName = "Test User"}
+        app.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail).Items.Add(post)
+        app.ActiveExplorer().AddToSelection(post)
+        addin.AutoTransfer(Control("ButtonAutoTransfer"))
+        Assert.Equal({"Email/Outbox/Unknown/Minutes.msg"}, Filed(folder))
+    End Sub
+
     ' The document stands at the end of the register path, or within it (named like Email|Inbox).
     <Theory>
     <InlineData("Email|Inbox", "Anna Berg", False, "|Email|Inbox|Anna Berg. A document stands at this place.")>
