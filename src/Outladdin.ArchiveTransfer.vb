@@ -77,9 +77,8 @@ Partial Public Class Outladdin
         ' set. A failed COM call leaves its target variable unchanged.
         On Error Resume Next
         RegEmpty = ""
-        ' &H80000001 is HKEY_CURRENT_USER and &H80000002 is HKEY_LOCAL_MACHINE. The user value
-        ' wins, and the machine value is read only when the user value is empty.
-        RegEmpty = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ObsalinOutl", "QueryDest").ToString
+        ' The user value wins, and the machine value is read only when the user value is empty.
+        RegEmpty = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ObsalinOutl", "QueryDest").ToString
 
         If RegEmpty <> "" Then
             If (RegEmpty = "0") Or (RegEmpty = "n") Or (RegEmpty = "N") Then
@@ -89,7 +88,7 @@ Partial Public Class Outladdin
                 QueryReg = True
             End If
         Else
-            RegEmpty = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ObsalinOutl", "QueryDest").ToString
+            RegEmpty = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ObsalinOutl", "QueryDest").ToString
             ' 0, n or N turn the tree dialog off. Any other value, including an empty machine
             ' value, leaves QueryReg True.
             If (RegEmpty = "0") Or (RegEmpty = "n") Or (RegEmpty = "N") Then
@@ -113,12 +112,12 @@ Partial Public Class Outladdin
         If res = 1 Then
             myObsalin = CreateObject(GetObsalinProgId("ELOprofessional"))
             ELOproduct = "ELOprofessional"
-            PostBoxDir = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\Obsalin32.1\Options", "Syslog").ToString
+            PostBoxDir = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\Obsalin32.1\Options", "Syslog").ToString
         End If
         If res = 2 Then
             myObsalin = CreateObject(GetObsalinProgId("ELOoffice"))
             ELOproduct = "ELOoffice"
-            PostBoxDir = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\Obsalin32.2\Options", "Syslog").ToString
+            PostBoxDir = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\Obsalin32.2\Options", "Syslog").ToString
         End If
 
         ' Only with CheckArchive checked is a missing client, or an archive name other than
@@ -158,7 +157,7 @@ Partial Public Class Outladdin
 
             'Get OutlMode value from registry
             RegEmpty = ""
-            RegEmpty = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ObsalinOutl", "OutlMode").ToString
+            RegEmpty = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ObsalinOutl", "OutlMode").ToString
 
             ' Same precedence as QueryDest: the user value wins, the machine value is the
             ' fallback, and 0 means the default mode 1.
@@ -171,7 +170,7 @@ Partial Public Class Outladdin
                     If bDebugMode Then dfile.WriteLine("OutlMode from Registry=" & CStr(OutlMode))
                 End If
             Else
-                RegEmpty = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ObsalinOutl", "OutlMode").ToString
+                RegEmpty = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ObsalinOutl", "OutlMode").ToString
                 If RegEmpty = "0" Then
                     If bDebugMode Then dfile.WriteLine("OutlMode from Registry -> No entry -> OutlMode=1")
                     OutlMode = 1
@@ -213,12 +212,11 @@ Partial Public Class Outladdin
                 Case 1, 8, 9
                     'norm call (Outlook <= 2000)
                     If sUseUniCodeMsgFormat = "1" Then
-                        ' 3 and 9 are olMSG and olMSGUnicode in OlSaveAsType, and
                         ' sUseUniCodeMsgFormat picks the Unicode one. Modes without a case here
                         ' keep OutlType and MailExt empty.
-                        OutlType = 9
+                        OutlType = OlSaveAsType.olMSGUnicode
                     Else
-                        OutlType = 3
+                        OutlType = OlSaveAsType.olMSG
                     End If
                     MailExt = "msg"
                     If bDebugMode Then dfile.WriteLine("Save as msg")
@@ -238,9 +236,9 @@ Partial Public Class Outladdin
 
             If sUseHtmlInsteadOfTxt = "1" Then
                 If bDebugMode Then dfile.WriteLine("UseHtmlInsteadOfTxt")
-                ' Only text output, olTXT being 0, is switched. Outlook versions starting with 12.
+                ' Only text output is switched. Outlook versions starting with 12.
                 ' save as MHT, and all others save as HTML.
-                If OutlType = 0 Then
+                If OutlType = OlSaveAsType.olTXT Then
                     If StrComp("12.", Left(OutlookApplication_definst.Version, 3)) = 0 Then
                         If bDebugMode Then dfile.WriteLine("Set to MHT")
                         MailExt = "mht"
@@ -540,7 +538,7 @@ START_TRANSFER:
                     ' The recipient limit applies only to msg output. A DocumentItem ends the
                     ' whole run. PostItem, S/MIME, contact and report items are not counted. Too
                     ' many recipients also ends the run, while items already filed stay filed.
-                    If OutlType = 3 Or OutlType = 9 Then
+                    If OutlType = OlSaveAsType.olMSG Or OutlType = OlSaveAsType.olMSGUnicode Then
 
                         If bDebugMode Then dfile.WriteLine("TypeName = " & TypeName(MyItem))
                         If TypeName(MyItem) = "DocumentItem" Then
@@ -574,9 +572,9 @@ START_TRANSFER:
 
                     If bDebugMode Then dfile.WriteLine("Try to save file")
 
-                    ' 5 is olHTML. Saving as HTML needs an HTML body, so any other body format is
+                    ' Saving as HTML needs an HTML body, so any other body format is
                     ' switched for the save and restored right after.
-                    If OutlType = 5 Then
+                    If OutlType = OlSaveAsType.olHTML Then
                         sectmp = MyItem.BodyFormat
                         If sectmp <> Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML Then
                             MyItem.BodyFormat = Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML
@@ -653,9 +651,9 @@ START_TRANSFER:
 
                     If iMaxBodyCharacters > 0 Then
                         sectmp = MyItem.BodyFormat
-                        ' 1 is olFormatPlain. The retry reads Body with a plain body and restores
+                        ' The retry reads Body with a plain body and restores
                         ' the original format afterwards.
-                        MyItem.BodyFormat = 1
+                        MyItem.BodyFormat = OlBodyFormat.olFormatPlain
                         myObsalin.ObjMemo = CollectAttachments(MyItem) + Left(MyItem.Body, iMaxBodyCharacters)
                         MyItem.BodyFormat = sectmp
                     End If
@@ -817,10 +815,10 @@ RECI_DONE:
                     PrintMask = Space(400)
                     APIres = GetProfileString("windows", "device", vbNullString, PrintMask, Len(PrintMask))
                     If bDebugMode Then dfile.WriteLine("Looking for grp file in " & sDruckTempPath)
-                    PrintModeGrp = CStr(GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpfile"))
+                    PrintModeGrp = CStr(GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpfile"))
                     If bDebugMode Then dfile.WriteLine("GetKeyValue PrintModeGrp=" & PrintModeGrp)
 
-                    PrintMode = CStr(GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive"))
+                    PrintMode = CStr(GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive"))
 
                     If bDebugMode Then dfile.WriteLine("GetKeyValue PrintMode=" & PrintMode)
 
@@ -828,9 +826,9 @@ RECI_DONE:
                     ' PrintToArchive 0 and PrintGrpFile 1 are set for the wait below. Afterwards
                     ' each is restored only toward the value read above: PrintToArchive back to 1
                     ' if it was 1, and PrintGrpFile back to 0 if it was 0.
-                    SetKeyValue(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive", "0", 1)
+                    SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive", "0", REG_SZ)
                     If bDebugMode Then dfile.WriteLine("SetKeyValue PrintGrpFile = 1")
-                    SetKeyValue(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpFile", "1", 1)
+                    SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpFile", "1", REG_SZ)
 
                     'Warten bis grp-file von TiffPrinter erzeugt wurde
                     Do
@@ -851,12 +849,12 @@ RECI_DONE:
 
                     If PrintMode = "1" Then
                         If bDebugMode Then dfile.WriteLine("SetKeyValue PrintToArchive = 1")
-                        SetKeyValue(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive", "1", 1)
+                        SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintToArchive", "1", REG_SZ)
                     End If
 
                     If PrintModeGrp = "0" Then
                         If bDebugMode Then dfile.WriteLine("SetKeyValue PrintGrpFile = 0")
-                        SetKeyValue(&H80000001, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpFile", "0", 1)
+                        SetKeyValue(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpFile", "0", REG_SZ)
                     End If
 
                 End If

@@ -43,7 +43,7 @@ Partial Public Class Outladdin
         If bAutoSaveBtnClicked = False Then
             If bDebugMode Then dfile.WriteLine("bAutoSaveBtnClicked = False")
             ' The per-user AutoSend value wins whenever it is non-empty, and the machine-wide
-            ' value (&H80000002 is HKEY_LOCAL_MACHINE) is read only when it is empty. Either way
+            ' value is read only when it is empty. Either way
             ' only "1" lets an item added to the watched folder through, while the button path
             ' skips this check entirely.
             If GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "" Then
@@ -52,7 +52,7 @@ Partial Public Class Outladdin
                     Exit Sub
                 End If
             Else
-                If GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "1" Then
+                If GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "1" Then
 
                     If bDebugMode Then dfile.WriteLine("Autosend not activated")
                     Exit Sub

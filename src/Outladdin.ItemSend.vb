@@ -52,15 +52,15 @@ Partial Public Class Outladdin
             ' The per-user (HKEY_CURRENT_USER) AutoSend value wins. The machine-wide
             ' (HKEY_LOCAL_MACHINE) value is read only when the user value is empty. Only the exact
             ' value "1" lets archiving continue.
-            If GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "" Then
-                If GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "1" Then
+            If GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "" Then
+                If GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "1" Then
                     If bDebugMode Then
                         dfile.WriteLine("Autosend not activated")
                     End If
                     Exit Sub
                 End If
             Else
-                If GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "1" Then
+                If GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSend") <> "1" Then
                     If bDebugMode Then
                         dfile.WriteLine("Autosend not activated")
                     End If

@@ -57,34 +57,33 @@ Partial Public Class Outladdin
                 sLanguage = "ITALIAN"
         End Select
         If bDebugMode = True Then dfile.WriteLine("GetKeyValueEx " & KeyProf)
-        ' &H80000002 is HKEY_LOCAL_MACHINE and &H80000001 is HKEY_CURRENT_USER. These three values
-        ' are read machine-wide only, with no per-user override.
-        WriteFieldObsalinArchived = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "WriteFieldObsalinArchived")
-        MaskFieldSmtpSender = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "MaskFieldSmtpSender")
-        MaskFieldSmtpRecipient = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "MaskFieldSmtpRecipient")
-        Dim sMaskFieldLength As String = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "MaskFieldLenght")
+        ' These three values are read machine-wide only, with no per-user override.
+        WriteFieldObsalinArchived = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "WriteFieldObsalinArchived")
+        MaskFieldSmtpSender = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "MaskFieldSmtpSender")
+        MaskFieldSmtpRecipient = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "MaskFieldSmtpRecipient")
+        Dim sMaskFieldLength As String = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "MaskFieldLenght")
         ' Empty gives 250. Otherwise Val takes the leading number, so "300x" gives 300 and text
         ' with no leading digits gives 0.
         If sMaskFieldLength = "" Then iMaskFieldLength = 250 Else iMaskFieldLength = Val(sMaskFieldLength)
         sUseHtmlInsteadOfTxt = "0"
         ' The per-user value wins. If neither key holds it, sUseHtmlInsteadOfTxt ends up empty
         ' rather than "0".
-        sUseHtmlInsteadOfTxt = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "UseHtmlInsteadOfTxt")
+        sUseHtmlInsteadOfTxt = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "UseHtmlInsteadOfTxt")
         If sUseHtmlInsteadOfTxt = "" Then
-            sUseHtmlInsteadOfTxt = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "UseHtmlInsteadOfTxt")
+            sUseHtmlInsteadOfTxt = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "UseHtmlInsteadOfTxt")
         End If
         If bDebugMode = True Then dfile.WriteLine("UseHtmlInsteadOfTxt=" & sUseHtmlInsteadOfTxt)
 
-        Dim sMaxBodyCharacters As String = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "MaxBodyCharacters")
+        Dim sMaxBodyCharacters As String = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "MaxBodyCharacters")
         ' Empty gives 2000. Val applies the same leading-number rule as the mask length.
         If sMaxBodyCharacters = "" Then iMaxBodyCharacters = 2000 Else iMaxBodyCharacters = Val(sMaxBodyCharacters)
         If bDebugMode = True Then dfile.WriteLine("Try to get ClientPath from " & KeyProf)
         ' The professional key is tried first, and the office key only when it has no ClientPath.
-        buf = GetKeyValueEx(&H80000002, KeyProf, "ClientPath")
+        buf = GetKeyValueEx(HKEY_LOCAL_MACHINE, KeyProf, "ClientPath")
         If buf = "" Then
             If bDebugMode = True Then dfile.WriteLine("No entry found for ELOprofessional")
             If bDebugMode = True Then dfile.WriteLine("Try to get ClientPath from " & KeyOfficeWow)
-            buf = GetKeyValueEx(&H80000002, KeyOffice, "ClientPath")
+            buf = GetKeyValueEx(HKEY_LOCAL_MACHINE, KeyOffice, "ClientPath")
         End If
         If bDebugMode = True Then dfile.WriteLine("ClientPath=" & buf)
         sTmp = Space(1024)
@@ -100,7 +99,7 @@ Partial Public Class Outladdin
         ' This value picks the ini section for every caption below. The per-user Macros Language
         ' entry is used first, and the [System] Language entry of the ini file is read only when
         ' it is empty. When neither names one, the install language found above stays.
-        buf = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\Macros", "Language")
+        buf = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\Macros", "Language")
         If buf = "" Then
             OBSALINReadBigIni(inifile, "System", "Language", buf)
         End If
@@ -127,7 +126,7 @@ Partial Public Class Outladdin
 
         ' A non-empty per-user value decides alone. Any value other than "1" unchecks the box, and
         ' the machine value is read only when the per-user one is empty.
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "CheckArchive")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "CheckArchive")
         If sChkArchive <> "" Then
             If sChkArchive = "1" Then
                 ConfigFrm.CheckArchive.CheckState = CheckState.Checked
@@ -135,23 +134,23 @@ Partial Public Class Outladdin
                 ConfigFrm.CheckArchive.CheckState = CheckState.Unchecked
             End If
         Else
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "CheckArchive")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "CheckArchive")
             If sChkArchive = "1" Then
                 ConfigFrm.CheckArchive.CheckState = CheckState.Checked
             Else
                 ConfigFrm.CheckArchive.CheckState = CheckState.Unchecked
             End If
         End If
-        ConfigFrm.EmailArchive.Text = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "EmailArchive")
+        ConfigFrm.EmailArchive.Text = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "EmailArchive")
         If ConfigFrm.EmailArchive.Text = "" Then
-            ConfigFrm.EmailArchive.Text = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "EmailArchive")
+            ConfigFrm.EmailArchive.Text = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "EmailArchive")
         End If
 
         ' Only when neither key holds a target does the box get the localized inbox default.
         ' Otherwise its text is left as it is here.
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
         If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
             If sChkArchive = "" Then
                 OBSALINReadBigIni(inifile, sLanguage, "OL_InboxDefault", sObjTitle)
                 ConfigFrm.AutoSaveBtnTarget.Text = sObjTitle
@@ -159,9 +158,9 @@ Partial Public Class Outladdin
         End If
         ' Same rule as above for the send target, which falls back to the localized outbox
         ' default.
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "AutoSendTarget")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSendTarget")
         If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "AutoSendTarget")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSendTarget")
             If sChkArchive = "" Then
                 OBSALINReadBigIni(inifile, sLanguage, "OL_OutboxDefault", sObjTitle)
 
@@ -169,11 +168,11 @@ Partial Public Class Outladdin
             End If
         End If
         ' This if statement is intensional written again, there can we set's which control save and sended target
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
         ' The sent-items box gets the outbox default, but it is keyed on the AutoSaveBtnTarget
         ' value, not on AutoSendTarget.
         If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
             If sChkArchive = "" Then
                 OBSALINReadBigIni(inifile, sLanguage, "OL_OutboxDefault", sObjTitle)
 
@@ -181,16 +180,16 @@ Partial Public Class Outladdin
             End If
         End If
 
-        sUseUniCodeMsgFormat = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "UseUniCodeMsgFormat")
+        sUseUniCodeMsgFormat = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "UseUniCodeMsgFormat")
         If sUseUniCodeMsgFormat = "" Then
-            sUseUniCodeMsgFormat = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "UseUniCodeMsgFormat")
+            sUseUniCodeMsgFormat = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "UseUniCodeMsgFormat")
             ' "0" is used only when both keys are empty. A non-empty per-user value is kept as it
             ' stands.
             If sUseUniCodeMsgFormat = "" Then sUseUniCodeMsgFormat = "0"
         End If
         sChkArchive = ""
         ' Same rule as CheckArchive: a non-empty per-user value wins, and only "1" checks the box.
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail")
         If sChkArchive <> "" Then
             If sChkArchive = "1" Then
                 ConfigFrm.ObsalinObjTypeMail.CheckState = CheckState.Checked
@@ -198,7 +197,7 @@ Partial Public Class Outladdin
                 ConfigFrm.ObsalinObjTypeMail.CheckState = CheckState.Unchecked
             End If
         Else
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail")
             If sChkArchive = "1" Then
                 ConfigFrm.ObsalinObjTypeMail.CheckState = CheckState.Checked
             Else
@@ -210,9 +209,9 @@ Partial Public Class Outladdin
         ' both are set on every path below.
         MaxRecipientsCount = 1000
         sMaxRecipientsCount = ""
-        sMaxRecipientsCount = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "MaxRecipientsCount")
+        sMaxRecipientsCount = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "MaxRecipientsCount")
         If sMaxRecipientsCount = "" Then
-            sMaxRecipientsCount = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "MaxRecipientsCount")
+            sMaxRecipientsCount = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "MaxRecipientsCount")
             If sMaxRecipientsCount = "" Then
                 MaxRecipientsCount = 1000
                 sMaxRecipientsCount = "1000"
@@ -225,7 +224,7 @@ Partial Public Class Outladdin
             MaxRecipientsCount = Val(sMaxRecipientsCount)
         End If
         sChkArchive = ""
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments")
         ' The prefix text box is enabled only while its checkbox is checked. Keep both set
         ' together on every branch.
         If sChkArchive <> "" Then
@@ -237,7 +236,7 @@ Partial Public Class Outladdin
                 ConfigFrm.AutoSavePrefix.Enabled = False
             End If
         Else
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments")
             If sChkArchive = "1" Then
                 ConfigFrm.cbAutoSavePrefix.CheckState = CheckState.Checked
                 ConfigFrm.AutoSavePrefix.Enabled = True
@@ -247,14 +246,14 @@ Partial Public Class Outladdin
             End If
         End If
         sChkArchive = ""
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "AutoSavePrefix")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSavePrefix")
         If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "AutoSavePrefix")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSavePrefix")
         End If
         ' The autosave prefix has no default and stays empty when neither key holds one.
         ConfigFrm.AutoSavePrefix.Text = sChkArchive
         sChkArchive = ""
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments")
         ' Same pairing as the autosave prefix: the checkbox state drives ArchivedPrefix.Enabled.
         If sChkArchive <> "" Then
             If sChkArchive = "1" Then
@@ -265,7 +264,7 @@ Partial Public Class Outladdin
                 ConfigFrm.ArchivedPrefix.Enabled = False
             End If
         Else
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments")
             If sChkArchive = "1" Then
                 ConfigFrm.cbSavedPrefix.CheckState = CheckState.Checked
                 ConfigFrm.ArchivedPrefix.Enabled = True
@@ -276,18 +275,18 @@ Partial Public Class Outladdin
 
         End If
         sChkArchive = ""
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "ArchivedPrefix")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ArchivedPrefix")
         If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "ArchivedPrefix")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "ArchivedPrefix")
         End If
         ' Unlike the autosave prefix, the archived prefix falls back to "[OBSALIN]" when neither
         ' key holds one.
         If sChkArchive = "" Then sChkArchive = "[OBSALIN]"
         ConfigFrm.ArchivedPrefix.Text = sChkArchive
         sChkArchive = ""
-        sChkArchive = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "IgnoreAdditionalRecipients")
+        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "IgnoreAdditionalRecipients")
         If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(&H80000002, "Software\OBSALIN Digital\ELOoutl", "IgnoreAdditionalRecipients")
+            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "IgnoreAdditionalRecipients")
         End If
         ' Only "1" checks the box. A non-empty per-user value hides the machine value.
         If sChkArchive = "1" Then

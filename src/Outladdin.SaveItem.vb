@@ -41,21 +41,19 @@ Partial Public Class Outladdin
         If bDebugMode Then dfile.WriteLine("OutlMode = " & Str(OutlMode))
         If bDebugMode Then dfile.WriteLine("OutlItem = " & OutlItem.Subject)
 
-        ' The second argument of SaveAs is an Outlook OlSaveAsType value: 3 is MSG, 9 is Unicode
-        ' MSG, 0 is plain text, 5 is HTML and 10 is MHTML. Modes 5 to 7 match no case, so
-        ' myObsalinVers stays 0 and myFilExt stays empty.
+        ' Modes 5 to 7 match no case, so myObsalinVers stays olTXT and myFilExt stays empty.
         Select Case OutlMode
             Case 1, 8, 9
-                If sUseUniCodeMsgFormat = "1" Then myObsalinVers = 9 Else myObsalinVers = 3
+                If sUseUniCodeMsgFormat = "1" Then myObsalinVers = Outlook.OlSaveAsType.olMSGUnicode Else myObsalinVers = Outlook.OlSaveAsType.olMSG
                 myFilExt = "msg"
             Case 2
-                myObsalinVers = 0
+                myObsalinVers = Outlook.OlSaveAsType.olTXT
                 myFilExt = "txt"
             Case 3
-                myObsalinVers = 0
+                myObsalinVers = Outlook.OlSaveAsType.olTXT
                 myFilExt = "txt"
             Case 4
-                myObsalinVers = 0
+                myObsalinVers = Outlook.OlSaveAsType.olTXT
                 myFilExt = "txt"
         End Select
         ' The trailing backslash is required because file names are appended directly. Since
@@ -66,17 +64,17 @@ Partial Public Class Outladdin
 
         If sUseHtmlInsteadOfTxt = "1" Then
             If bDebugMode Then dfile.WriteLine("UseHtmlInsteadOfTxt")
-            If myObsalinVers = 0 Then
-                ' When the Outlook version string starts with "12.", text modes save MHTML (format
-                ' 10) instead of HTML (format 5).
+            If myObsalinVers = Outlook.OlSaveAsType.olTXT Then
+                ' When the Outlook version string starts with "12.", text modes save MHTML
+                ' instead of HTML.
                 If StrComp("12.", Microsoft.VisualBasic.Left(OutlookApplication_definst.Version, 3)) = 0 Then
                     If bDebugMode Then dfile.WriteLine("Set to MHT")
                     myFilExt = "mht"
-                    myObsalinVers = 10
+                    myObsalinVers = Outlook.OlSaveAsType.olMHTML
                 Else
                     If bDebugMode Then dfile.WriteLine("Set to HTML")
                     myFilExt = "html"
-                    myObsalinVers = 5
+                    myObsalinVers = Outlook.OlSaveAsType.olHTML
                 End If
             End If
         End If
@@ -115,9 +113,9 @@ Partial Public Class Outladdin
                 End If
 
                 If sUseUniCodeMsgFormat = "1" Then
-                    OutlItem.SaveAs(SndFilFull, 9)
+                    OutlItem.SaveAs(SndFilFull, Outlook.OlSaveAsType.olMSGUnicode)
                 Else
-                    OutlItem.SaveAs(SndFilFull, 3)
+                    OutlItem.SaveAs(SndFilFull, Outlook.OlSaveAsType.olMSG)
                 End If
 
                 myObsalin.SetCookie("OfficeFileName", SndFilFull)
@@ -166,7 +164,7 @@ Partial Public Class Outladdin
                 Err.Clear()
                 On Error GoTo 0
             End If
-            If myObsalinVers = 3 Or myObsalinVers = 9 Then
+            If myObsalinVers = Outlook.OlSaveAsType.olMSG Or myObsalinVers = Outlook.OlSaveAsType.olMSGUnicode Then
                 If TypeName(OutlItem) <> "PostItem" Then
                     If TypeName(OutlItem) <> "ReportItem" Then
                         If UCase(OutlItem.MessageClass) <> "IPM.NOTE.SMIME" Then
@@ -179,12 +177,12 @@ Partial Public Class Outladdin
                     End If
                 End If
             End If
-            ' Saving as HTML needs BodyFormat 2 (HTML). The format is switched only for the SaveAs
+            ' Saving as HTML needs an HTML body. The format is switched only for the SaveAs
             ' call and then set back.
-            If myObsalinVers = 5 Then
+            If myObsalinVers = Outlook.OlSaveAsType.olHTML Then
                 curDocItem = OutlItem.BodyFormat
-                If curDocItem <> 2 Then
-                    OutlItem.BodyFormat = 2
+                If curDocItem <> Outlook.OlBodyFormat.olFormatHTML Then
+                    OutlItem.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
                     OutlItem.SaveAs(myTempName, myObsalinVers)
                     OutlItem.BodyFormat = curDocItem
                 Else
@@ -208,12 +206,12 @@ Partial Public Class Outladdin
             myObsalin.ObjMemo = CollectAttachments(myAttachment) & Microsoft.VisualBasic.Left(OutlItem.Body, iMaxBodyCharacters)
         End If
         ' The log marks a failed body read as a signed or encrypted item. The read is retried once
-        ' with BodyFormat 1 (plain text), and the original format is restored afterwards.
+        ' with a plain text body, and the original format is restored afterwards.
         If Err.Number Then
             If bDebugMode Then dfile.WriteLine("Error mail body object, maybe signated or crypted.")
             If iMaxBodyCharacters > 0 Then
                 curDocItem = OutlItem.BodyFormat
-                OutlItem.BodyFormat = 1
+                OutlItem.BodyFormat = Outlook.OlBodyFormat.olFormatPlain
                 myObsalin.ObjMemo = CollectAttachments(myAttachment) & Microsoft.VisualBasic.Left(OutlItem.Body, iMaxBodyCharacters)
                 OutlItem.BodyFormat = curDocItem
             End If

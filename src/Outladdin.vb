@@ -52,15 +52,15 @@ Partial Public Class Outladdin
         ' boxes and text fields as settings.
         ConfigFrm.ConfigFrm_Load(Me, System.EventArgs.Empty)
 
-        strCodeBase = GetKeyValueEx(&H80000000, "CLSID\{C7C749D6-3514-4FF2-9B4C-15A3B6D7DB27}\InprocServer32", "CodeBase").ToString
+        strCodeBase = GetKeyValueEx(HKEY_CLASSES_ROOT, "CLSID\{C7C749D6-3514-4FF2-9B4C-15A3B6D7DB27}\InprocServer32", "CodeBase").ToString
         If UCase(Left(strCodeBase, 8)) = "FILE:///" Then
             strCodeBase = Mid(strCodeBase, 9)
         End If
         fvi = FileVersionInfo.GetVersionInfo(strCodeBase)
         result = fvi.FileVersion & " @ " & strCodeBase
-        SetKeyValue(&H80000001, "SOFTWARE\OBSALIN Digital\Versions", "Microsoft Outlook Add-In (OBSALINAddinX64.dll)", result, 1)
+        SetKeyValue(HKEY_CURRENT_USER, "SOFTWARE\OBSALIN Digital\Versions", "Microsoft Outlook Add-In (OBSALINAddinX64.dll)", result, REG_SZ)
 
-        rdebug = GetKeyValueEx(&H80000001, "Software\OBSALIN Digital\ELOoutl", "Debug")
+        rdebug = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "Debug")
 
         ' Only the exact string "1" turns debug mode on. Any other value turns it off.
         If rdebug.ToString = "1" Then
