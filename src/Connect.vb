@@ -17,7 +17,7 @@ Public Class Connect
     Implements Extensibility.IDTExtensibility2, IRibbonExtensibility
     Private applicationObject As Object
     Private addInInstance As Object
-    Private X As New Outladdin 'Methodenparameter definieren, die der Connect - KLasse
+    Private addin As New Outladdin 'Methodenparameter definieren, die der Connect - KLasse
 
 
     Public Sub OnBeginShutdown(ByRef custom As Array) Implements Extensibility.IDTExtensibility2.OnBeginShutdown
@@ -31,12 +31,12 @@ Public Class Connect
     Public Sub OnStartupComplete(ByRef custom As Array) Implements Extensibility.IDTExtensibility2.OnStartupComplete
         ' Office calls OnConnection before OnStartupComplete, so applicationObject has already
         ' been set when it is passed on here.
-        X.init(applicationObject)
+        addin.init(applicationObject)
     End Sub
 
     Public Sub OnDisconnection(ByVal RemoveMode As Extensibility.ext_DisconnectMode, ByRef custom As Array) Implements Extensibility.IDTExtensibility2.OnDisconnection
         ' This passes the same Outlook application object that init received.
-        X.uninit(applicationObject)
+        addin.uninit(applicationObject)
     End Sub
 
     Public Sub OnConnection(ByVal application As Object, ByVal connectMode As Extensibility.ext_ConnectMode, ByVal addInInst As Object, ByRef custom As Array) Implements Extensibility.IDTExtensibility2.OnConnection
@@ -88,52 +88,36 @@ Public Class Connect
     Public Function GetLabel(ByVal Control As IRibbonControl) As String
         Dim MeinText As String
         Dim Value As New System.Text.StringBuilder(255)
-        Dim S As String
-        Dim A As String
-        Dim Ico As String
-        Dim B As String
-        Dim Spr As String
+        Dim iniFile As String
+        Dim language As String
 
         ' The ini file is looked up next to the add-in DLL, not in the Outlook folder.
-        Ico = Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) & "\ObsalinMakro.ini"
-        B = "System"
-        S = "Language"
-        A = "English"
+        iniFile = Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location) & "\ObsalinMakro.ini"
         ' If the file or the key is missing, the language falls back to English. That value
         ' then names the section that holds the captions.
-        GetPrivateProfileString(B, S, A, Value, Value.Capacity, Ico)
-        Spr = Value.ToString
+        GetPrivateProfileString("System", "Language", "English", Value, Value.Capacity, iniFile)
+        language = Value.ToString
 
         ' Any control not listed below, such as a separator, gets an empty caption.
         MeinText = ""
         Select Case Control.Id
             Case "ButtonCfg"
-                A = "OL_ObsalinConfig"
-                S = "Config"
                 ' If a caption key is missing, the caption shows "Config". The same buffer is
                 ' reused, so captions longer than 255 characters are cut short.
-                GetPrivateProfileString(Spr, A, S, Value, Value.Capacity, Ico)
+                GetPrivateProfileString(language, "OL_ObsalinConfig", "Config", Value, Value.Capacity, iniFile)
                 MeinText = Value.ToString
             Case "ButtonSearch"
-                A = "ObsalinSearch"
-                S = "Config"
-                GetPrivateProfileString(Spr, A, S, Value, Value.Capacity, Ico)
+                GetPrivateProfileString(language, "ObsalinSearch", "Config", Value, Value.Capacity, iniFile)
                 MeinText = Value.ToString
             Case "ButtonTransfer"
-                A = "OL_TransferDlgTitle"
-                S = "Config"
-                GetPrivateProfileString(Spr, A, S, Value, Value.Capacity, Ico)
+                GetPrivateProfileString(language, "OL_TransferDlgTitle", "Config", Value, Value.Capacity, iniFile)
                 MeinText = Value.ToString
             Case "ButtonAutoTransfer"
-                A = "OL_AutoTransfer"
-                S = "Config"
-                GetPrivateProfileString(Spr, A, S, Value, Value.Capacity, Ico)
+                GetPrivateProfileString(language, "OL_AutoTransfer", "Config", Value, Value.Capacity, iniFile)
                 MeinText = Value.ToString
             ' This case serves the group label, which has getLabel but no getImage.
             Case "ObsalinGroup"
-                A = "OL_ObsalinArchiveTransfer"
-                S = "Config"
-                GetPrivateProfileString(Spr, A, S, Value, Value.Capacity, Ico)
+                GetPrivateProfileString(language, "OL_ObsalinArchiveTransfer", "Config", Value, Value.Capacity, iniFile)
                 MeinText = Value.ToString
         End Select
 
@@ -141,24 +125,18 @@ Public Class Connect
     End Function
 
     Public Function GetImage(ByVal Control As IRibbonControl) As stdole.IPictureDisp
-        Dim Icon, Custom, Custom1, Custom2 As Bitmap
-
         ' ButtonAutoTransfer has no case of its own. It and any other new control that uses
         ' getImage fall through to ObsalinAutoArchive.png. A missing PNG file makes the Bitmap
         ' constructor throw.
         Select Case Control.Id
             Case "ButtonCfg"
-                Icon = New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "Config.png"))
-                Return PictureDispConverter.ToIPictureDisp(DirectCast(Icon, System.Drawing.Image))
+                Return PictureDispConverter.ToIPictureDisp(New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "Config.png")))
             Case "ButtonSearch"
-                Custom = New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinSearch.png"))
-                Return PictureDispConverter.ToIPictureDisp(DirectCast(Custom, System.Drawing.Image))
+                Return PictureDispConverter.ToIPictureDisp(New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinSearch.png")))
             Case "ButtonTransfer"
-                Custom1 = New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinArchive.png"))
-                Return PictureDispConverter.ToIPictureDisp(DirectCast(Custom1, System.Drawing.Image))
+                Return PictureDispConverter.ToIPictureDisp(New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinArchive.png")))
             Case Else
-                Custom2 = New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinAutoArchive.png"))
-                Return PictureDispConverter.ToIPictureDisp(DirectCast(Custom2, System.Drawing.Image))
+                Return PictureDispConverter.ToIPictureDisp(New Bitmap(Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "ObsalinAutoArchive.png")))
         End Select
     End Function
 
@@ -167,21 +145,21 @@ Public Class Connect
     ''' Public and to take an IRibbonControl.
     ''' </summary>
     Public Sub ShowConfigDlg(ByVal Control As IRibbonControl)
-        X.objConfigButton_Click(True)
+        addin.objConfigButton_Click(True)
     End Sub
 
     Public Sub AutoTransfer(ByVal Control As IRibbonControl)
-        X.objAutoSaveButton_Click(True)
+        addin.objAutoSaveButton_Click(True)
     End Sub
 
 
     Public Sub ArchivTransfer(ByVal Control As IRibbonControl)
-        X.objCBButton_Click(True)
+        addin.objCBButton_Click(True)
     End Sub
 
 
     Public Sub StartSearch(ByVal Control As IRibbonControl)
-        X.objSearchButton_Click(True)
+        addin.objSearchButton_Click(True)
     End Sub
 
 

@@ -10,7 +10,7 @@ Imports Microsoft.Win32
 Partial Public Class Outladdin
 
     Sub objCBButton_Click(ByRef CancelDefault As Boolean)
-        Dim Goto_Object As Integer
+        Dim MainObjId As Integer
         Dim k, x, y, res As Integer
         Dim osinfo As OSVERSIONINFO
         osinfo.dwBuildNumber = 0
@@ -28,7 +28,7 @@ Partial Public Class Outladdin
         Dim TempPath1 As String
         Dim PrintMask As String
         Dim Attachs As Object
-        Dim FirstSel As String
+        Dim ReciList As String
         Dim GuidStr As String
         Dim MessageName As String
         Dim Mask As Integer
@@ -37,11 +37,11 @@ Partial Public Class Outladdin
         Dim NewText As String
         Dim PrintMode As String
         Dim PrintModeGrp As String
-        Dim sectmp As Integer
+        Dim curBodyFormat As Integer
         Dim SelCount As Integer
-        Dim Typ_Renamed As String
+        Dim myTypeName As String
         Dim objOutlSel As Object
-        Dim objOutlAtt As String
+        Dim sObjShort As String
         Dim p As Integer
         Dim MyItem As Object
         Dim MyAtt As Object
@@ -56,9 +56,9 @@ Partial Public Class Outladdin
         Dim PostBoxDir As String = ""
         Dim PrintFile As String = ""
         Dim QueryReg As Boolean
-        Dim OBSALINBringToFront As Boolean
+        Dim bStartEntryFound As Boolean
         Dim MinDocLevelParent As Integer
-        Dim strObjPropAcc As PropertyAccessor
+        Dim myPA As PropertyAccessor
         Dim PostBoxId As Integer
         Dim PostBoxId2 As Integer
         Dim AttachmentRes As Integer
@@ -332,7 +332,7 @@ Partial Public Class Outladdin
                             myObsalin.BringToFront()
                             ' Set True only when a start entry was found. DoSelArcTreeEx then
                             ' opens the tree dialog on that entry instead of plain DoSelArcTree.
-                            OBSALINBringToFront = False
+                            bStartEntryFound = False
 
                             If bDebugMode Then dfile.WriteLine("Check for DoSelArcTreeEx function")
                             If bDebugMode Then dfile.WriteLine("OBSALINVersion = " & myObsalin.Version)
@@ -363,13 +363,13 @@ Partial Public Class Outladdin
                                         myObsalin.SaveObject(2)
 
                                         If bDebugMode Then dfile.WriteLine("Enable possibility for DoSelArcTreeEx")
-                                        OBSALINBringToFront = True
+                                        bStartEntryFound = True
                                     End If
                                 End If
                             End If
 
                             'Mark last OBSALIN object
-                            If OBSALINBringToFront Then
+                            If bStartEntryFound Then
                                 If bDebugMode Then dfile.WriteLine("Call function DoSelArcTreeEx")
                                 If bDebugMode Then dfile.WriteLine("ObjId = " & Str(y))
                                 y = myObsalin.DoSelArcTreeEx(0, OL_MailSave, 1, 1, y)
@@ -575,11 +575,11 @@ START_TRANSFER:
                     ' Saving as HTML needs an HTML body, so any other body format is
                     ' switched for the save and restored right after.
                     If OutlType = OlSaveAsType.olHTML Then
-                        sectmp = MyItem.BodyFormat
-                        If sectmp <> Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML Then
+                        curBodyFormat = MyItem.BodyFormat
+                        If curBodyFormat <> Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML Then
                             MyItem.BodyFormat = Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML
                             MyItem.SaveAs(TempPath1, OutlType)
-                            MyItem.BodyFormat = sectmp
+                            MyItem.BodyFormat = curBodyFormat
                         Else
                             MyItem.SaveAs(TempPath1, OutlType)
                         End If
@@ -629,9 +629,9 @@ START_TRANSFER:
                 End If
 
 
-                ' objOutlAtt keeps the final short name, including any [A], for the info messages
+                ' sObjShort keeps the final short name, including any [A], for the info messages
                 ' and as the base of attachment names.
-                objOutlAtt = myObsalin.ObjShort
+                sObjShort = myObsalin.ObjShort
 
                 If bDebugMode Then dfile.WriteLine("MyItem.Body")
 
@@ -650,12 +650,12 @@ START_TRANSFER:
                     If bDebugMode Then dfile.WriteLine("Error mail body object, maybe signated or crypted.")
 
                     If iMaxBodyCharacters > 0 Then
-                        sectmp = MyItem.BodyFormat
+                        curBodyFormat = MyItem.BodyFormat
                         ' The retry reads Body with a plain body and restores
                         ' the original format afterwards.
                         MyItem.BodyFormat = OlBodyFormat.olFormatPlain
                         myObsalin.ObjMemo = CollectAttachments(MyItem) + Left(MyItem.Body, iMaxBodyCharacters)
-                        MyItem.BodyFormat = sectmp
+                        MyItem.BodyFormat = curBodyFormat
                     End If
                 End If
 
@@ -692,12 +692,12 @@ START_TRANSFER:
                     If bDebugMode Then dfile.WriteLine("OutlMask > 0")
 
                     'Check type of object
-                    Typ_Renamed = TypeName(MyItem)
+                    myTypeName = TypeName(MyItem)
 
-                    If bDebugMode Then dfile.WriteLine("TypeName=" & Typ_Renamed)
+                    If bDebugMode Then dfile.WriteLine("TypeName=" & myTypeName)
 
                     'For outlook allowed only type "MailItem" "PostItem" and MeetingItem
-                    If Typ_Renamed = "MailItem" Or Typ_Renamed = "MeetingItem" Or Typ_Renamed = "PostItem" Then
+                    If myTypeName = "MailItem" Or myTypeName = "MeetingItem" Or myTypeName = "PostItem" Then
 
                         If ((myObsalin.Version >= 300350) And (ELOproduct = "ELOprofessional")) Or ((ELOproduct = "ELOoffice") And (myObsalin.Version > 500240)) Then
                             If myObsalin.QueryOption(4) > 0 Then
@@ -715,7 +715,7 @@ START_TRANSFER:
                             myObsalin.SetObjAttrib(Val(MaskFieldSmtpSender), GetSmtpAddressForSender(MyItem))
                         End If
 
-                        If Typ_Renamed <> "PostItem" Then
+                        If myTypeName <> "PostItem" Then
 
                             If bDebugMode Then dfile.WriteLine("MyReci = MyItem.Recipients")
 
@@ -729,22 +729,22 @@ START_TRANSFER:
 
                             On Error Resume Next
 
-                            FirstSel = ""
+                            ReciList = ""
 
                             For i = 1 To MyReci.Count
 
                                 If bDebugMode Then dfile.WriteLine("Recipients.Count=" & CStr(MyReci.Count))
 
                                 If (i > 1) Then
-                                    FirstSel = FirstSel & "; "
+                                    ReciList = ReciList & "; "
                                 End If
                                 ' Names are joined with "; ", so A and B give "A; B". Single
                                 ' quotes are removed, and the result is cut to iMaskFieldLength
                                 ' when stored.
-                                FirstSel = FirstSel & MyReci(i).Name
+                                ReciList = ReciList & MyReci(i).Name
                             Next
 
-                            FirstSel = Replace(FirstSel, "'", "")
+                            ReciList = Replace(ReciList, "'", "")
 
                             If MaskFieldSmtpRecipient <> "" Then
                                 If bDebugMode Then dfile.WriteLine("Get MaskFieldSmtpRecipient")
@@ -763,7 +763,7 @@ START_TRANSFER:
 ERROR_NO_RECI:
 
                         If bDebugMode Then dfile.WriteLine("No Recipients received")
-                        FirstSel = "No Recipients"
+                        ReciList = "No Recipients"
 
                         On Error Resume Next
 
@@ -771,16 +771,16 @@ RECI_DONE:
 
                         If ((myObsalin.Version >= 300350) And (ELOproduct = "ELOprofessional")) Or ((ELOproduct = "ELOoffice") And (myObsalin.Version > 500240)) Then
                             If myObsalin.QueryOption(5) > 0 Then
-                                myObsalin.SetObjAttrib(myObsalin.QueryOption(5) - 1, Left(FirstSel, iMaskFieldLength))
-                                If bDebugMode Then dfile.WriteLine("Index string 1 = " & FirstSel)
+                                myObsalin.SetObjAttrib(myObsalin.QueryOption(5) - 1, Left(ReciList, iMaskFieldLength))
+                                If bDebugMode Then dfile.WriteLine("Index string 1 = " & ReciList)
                             End If
                             If myObsalin.QueryOption(6) > 0 Then
                                 If bDebugMode Then dfile.WriteLine("Index string 2 = " & MyItem.EntryId)
                                 myObsalin.SetObjAttrib(myObsalin.QueryOption(6) - 1, MyItem.EntryId)
                             End If
                         Else
-                            If bDebugMode Then dfile.WriteLine("Old version, SetObjAttrib 1: " & FirstSel)
-                            myObsalin.SetObjAttrib(1, Left(FirstSel, iMaskFieldLength))
+                            If bDebugMode Then dfile.WriteLine("Old version, SetObjAttrib 1: " & ReciList)
+                            myObsalin.SetObjAttrib(1, Left(ReciList, iMaskFieldLength))
                         End If
 
                     End If
@@ -788,7 +788,7 @@ RECI_DONE:
                     ' Report items are not in the list above. They get Outlook Report as sender in
                     ' field 0 and the current user as recipient. Older clients set only the
                     ' sender.
-                    If Typ_Renamed = "ReportItem" Then
+                    If myTypeName = "ReportItem" Then
                         'Short special case for report item
                         If bDebugMode Then dfile.WriteLine("Sender=Outlook Report")
                         myObsalin.SetObjAttrib(0, "Outlook Report")
@@ -927,7 +927,7 @@ RECI_DONE:
                         ' AddPostboxFile returns 1 on success. Only then does the subject get the
                         ' prefix and the mail get saved in Outlook.
                         If myObsalin.AddPostboxFile(TempPath1) = 1 Then
-                            ShowInfoMsg("OBSALIN", objOutlAtt, "")
+                            ShowInfoMsg("OBSALIN", sObjShort, "")
                             If ConfigFrm.cbSavedPrefix.CheckState Then
 
                                 MyItem.Subject = ConfigFrm.ArchivedPrefix.Text & " " & MyItem.Subject.ToString
@@ -1168,7 +1168,7 @@ CONTINUE_ATT_LOOP:
                         AttachmentRes = myObsalin.AddPostboxFile(TempPath1)
                         ' The info message appears here only with OnlyMailbox checked. Otherwise
                         ' it is shown after the archive move.
-                        If AttachmentRes = 1 And ConfigFrm.OnlyMailbox.CheckState = 1 Then ShowInfoMsg("OBSALIN", objOutlAtt, "")
+                        If AttachmentRes = 1 And ConfigFrm.OnlyMailbox.CheckState = 1 Then ShowInfoMsg("OBSALIN", sObjShort, "")
                         If AttachmentRes = 1 Then
 
                             If ConfigFrm.cbSavedPrefix.CheckState Then
@@ -1287,8 +1287,8 @@ CONTINUE_ATT_LOOP:
                                                 ' the mail.
                                                 PropName = "http://schemas.microsoft.com/mapi/string/{00020329-0000-0000-C000-000000000046}/ObsalinArchived"
                                                 NewText = "0~" & GetTimeStr() & "~" & GuidStr
-                                                strObjPropAcc = MyItem.PropertyAccessor
-                                                strObjPropAcc.SetProperty(PropName, NewText)
+                                                myPA = MyItem.PropertyAccessor
+                                                myPA.SetProperty(PropName, NewText)
                                                 If bDebugMode Then dfile.WriteLine("Written: " & NewText)
                                                 MyItem.Save()
                                                 If bDebugMode Then dfile.WriteLine("Data updated")
@@ -1300,17 +1300,17 @@ CONTINUE_ATT_LOOP:
                                     myObsalin.RunObsalinScript("OBSALIN_VBA_ARCHIVED")
                                     If ConfigFrm.GotoId.CheckState = 1 Then
                                         If bDebugMode Then dfile.WriteLine("Transfer ok, goto id")
-                                        Goto_Object = myObsalin.GetEntryId(-2)
-                                        myObsalin.GotoId(Goto_Object)
+                                        MainObjId = myObsalin.GetEntryId(-2)
+                                        myObsalin.GotoId(MainObjId)
                                     End If
-                                    ShowInfoMsg("OBSALIN", objOutlAtt, "")
+                                    ShowInfoMsg("OBSALIN", sObjShort, "")
                                 End If
                             End If
 
                             If bDebugMode Then dfile.WriteLine("GetEntryId(-2)")
                             ' Keeps the id of the entry moved last, the main document, so that
                             ' attachment entries in modes 3, 4, 6 and 8 can be linked to it.
-                            Goto_Object = myObsalin.GetEntryId(-2)
+                            MainObjId = myObsalin.GetEntryId(-2)
 
                             If (OutlMode = 5) Or (OutlMode = 6) Or (OutlMode = 7) Then
                                 'Clean print output queue
@@ -1407,11 +1407,11 @@ CONTINUE_ATT_LOOP:
                                             ' InsertDocAttachmentEx with both.
                                             If ((myObsalin.Version < 300175) And (ELOproduct = "ELOprofessional")) Or ((ELOproduct = "ELOoffice") And (myObsalin.Version < 500000)) Then
                                                 If myObsalin.InsertDocAttachment(PostBoxId, TempPath & "OBSALIN_" & AttName) = 1 Then
-                                                    ShowInfoMsg("OBSALIN", objOutlAtt, "Att: " & MyAtt.DisplayName)
+                                                    ShowInfoMsg("OBSALIN", sObjShort, "Att: " & MyAtt.DisplayName)
                                                 End If
                                             Else
                                                 If myObsalin.InsertDocAttachmentEx(PostBoxId, TempPath & "OBSALIN_" & AttName, MyAtt.DisplayName, AttCount) = 1 Then
-                                                    ShowInfoMsg("OBSALIN", objOutlAtt, "Att: " & MyAtt.DisplayName)
+                                                    ShowInfoMsg("OBSALIN", sObjShort, "Att: " & MyAtt.DisplayName)
                                                 End If
                                             End If
 
@@ -1429,7 +1429,7 @@ NEXT_INSERT_ATT:
                                 If bDebugMode Then dfile.WriteLine("OutlMode = 3,4,6,8 take attachment file")
 
                                 Attachs = MyItem.Attachments
-                                objOutlAtt = myObsalin.ObjShort
+                                sObjShort = myObsalin.ObjShort
 
                                 For Each MyAtt In Attachs
 
@@ -1493,9 +1493,9 @@ NEXT_INSERT_ATT:
                                         If bDebugMode Then dfile.WriteLine("Prepare OBSALIN object")
                                         ' Each attachment gets its own object with the same mask,
                                         ' named short name ( display name ), where the short name
-                                        ' is objOutlAtt as read just before the loop.
+                                        ' is sObjShort as read just before the loop.
                                         myObsalin.PrepareObjectEx(-2, 254, Mask)
-                                        myObsalin.ObjShort = objOutlAtt.ToString & " ( " & MyAtt.DisplayName.ToString & " )"
+                                        myObsalin.ObjShort = sObjShort & " ( " & MyAtt.DisplayName.ToString & " )"
 
                                         If ConfigFrm.ShowIndexForm.CheckState Then
                                             If bDebugMode Then dfile.WriteLine("ShowIndexForm = true")
@@ -1564,7 +1564,7 @@ NEXT_INSERT_ATT:
                                             If myObsalin.AddPostboxFile(TempPath & "OBSALIN_" & AttName) = 1 Then
                                                 If bDebugMode Then dfile.WriteLine("Post file added")
                                                 If ConfigFrm.OnlyMailbox.CheckState = 1 Then
-                                                    ShowInfoMsg("OBSALIN", objOutlAtt, "Att: " & MyAtt.DisplayName)
+                                                    ShowInfoMsg("OBSALIN", sObjShort, "Att: " & MyAtt.DisplayName)
                                                 End If
                                                 If bDebugMode Then dfile.WriteLine("Kill temp file")
                                                 Kill(TempPath & "OBSALIN_" & AttName)
@@ -1630,7 +1630,7 @@ NEXT_INSERT_ATT:
                                                 ' file, and the link below is still attempted.
                                                 If myObsalin.MoveToArchive("#" & CStr(y)) = 1 Then
                                                     If bDebugMode Then dfile.WriteLine("Moved to archive ok")
-                                                    ShowInfoMsg("OBSALIN", objOutlAtt, "Att: " & MyAtt.DisplayName)
+                                                    ShowInfoMsg("OBSALIN", sObjShort, "Att: " & MyAtt.DisplayName)
                                                 Else
                                                     bDelItem = False
                                                     Kill(myObsalin.ActivePostFile)
@@ -1639,11 +1639,11 @@ NEXT_INSERT_ATT:
                                                 If bDebugMode Then dfile.WriteLine("MoveToArchive finished")
                                                 PostBoxId2 = myObsalin.GetEntryId(-2)
                                                 If bDebugMode Then dfile.WriteLine("Add link")
-                                                ' Goto_Object was read right after the main document
+                                                ' MainObjId was read right after the main document
                                                 ' was moved, so this links each attachment entry to
                                                 ' its mail entry; PostBoxId2 is the attachment entry
                                                 ' just moved.
-                                                AttachmentRes = myObsalin.AddLink(Goto_Object, PostBoxId2)
+                                                AttachmentRes = myObsalin.AddLink(MainObjId, PostBoxId2)
                                             End If
                                         End If
                                     End If

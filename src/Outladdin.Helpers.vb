@@ -41,7 +41,6 @@ Partial Public Class Outladdin
 
     Function ShowInfoMsg1(ByRef s As String, ByRef sItem As String, ByRef sAtt As String, ByRef ss As String)
         'show the interface information IF activated
-        Dim t As Object = Nothing
         Dim PvMsg As String
         PvMsg = ShowMsg.msg.Text
         ShowMsg.msg.Text = ss
@@ -61,8 +60,7 @@ Partial Public Class Outladdin
         ShowMsg.Hide()
         ' The previous message text is put back so the form keeps its own text between popups.
         ShowMsg.msg.Text = PvMsg
-        ' t is never assigned, so this always returns Nothing.
-        Return t
+        Return Nothing
     End Function
     Function CollectAttachments(ByRef io As Object) As String
         Dim i As Short
@@ -74,9 +72,9 @@ Partial Public Class Outladdin
         ' i is a Short, so this assumes no more than 32767 attachments.
         For i = 1 To io.Attachments.Count
             If i = io.Attachments.Count Then
-                s = s.ToString & io.Attachments.Item(i).DisplayName.ToString & vbCrLf
+                s = s & io.Attachments.Item(i).DisplayName.ToString & vbCrLf
             Else
-                s = s.ToString & io.Attachments.Item(i).DisplayName.ToString & vbCrLf & "                      "
+                s = s & io.Attachments.Item(i).DisplayName.ToString & vbCrLf & "                      "
             End If
         Next
         ' With no attachments the label still gets its line break before the separator.

@@ -1,6 +1,5 @@
 Imports System.Windows.Forms
 Imports System
-Imports desktop
 
 Partial Public Class Outladdin
 

@@ -12,8 +12,8 @@ Partial Public Class Outladdin
 
 #Region "Definition items"
     Private Sub objMailItems_ItemAdd(ByVal Item As Object) Handles objMailItems.ItemAdd
-        Dim k As OSVERSIONINFO
-        Dim bIsMappedArchive As Boolean
+        Dim osinfo As OSVERSIONINFO
+        Dim bStartEntryFound As Boolean
         Dim nResult As Integer
         Dim obsalinEntry As Integer
         Dim MyObsalinDest As String
@@ -25,11 +25,11 @@ Partial Public Class Outladdin
         Dim objType As Short
         Dim tFolder As String
 
-        k.dwBuildNumber = 0
-        k.dwMajorVersion = 0
-        k.dwMinorVersion = 0
-        k.dwPlatformID = 0
-        k.szCSDVersion = ""
+        osinfo.dwBuildNumber = 0
+        osinfo.dwMajorVersion = 0
+        osinfo.dwMinorVersion = 0
+        osinfo.dwPlatformID = 0
+        osinfo.szCSDVersion = ""
 
         objExpl = objOutlook.ActiveExplorer
         objNS = objOutlook.GetNamespace("MAPI")
@@ -139,7 +139,7 @@ Partial Public Class Outladdin
 
                 myObsalin.BringToFront()
 
-                bIsMappedArchive = False
+                bStartEntryFound = False
                 ' Only for this product at version 400243 or above with tree start "*" does the
                 ' tree open at the entry currently selected in the client; otherwise it opens
                 ' without a start entry.
@@ -161,11 +161,11 @@ Partial Public Class Outladdin
                                 obsalinEntry = myObsalin.ObjMainParent
                             End If
                             myObsalin.SaveObject(2)
-                            bIsMappedArchive = True
+                            bStartEntryFound = True
                         End If
                     End If
                 End If
-                If bIsMappedArchive Then
+                If bStartEntryFound Then
                     obsalinEntry = myObsalin.DoSelArcTreeEx(0, OL_MailSave, 1, 1, obsalinEntry)
                 Else
                     obsalinEntry = myObsalin.DoSelArcTree(0, OL_MailSave, 1, 1)
@@ -323,7 +323,7 @@ Partial Public Class Outladdin
         If bDebugMode Then dfile.WriteLine("GetTempPathA")
         ' The buffer holds 255 NUL characters while the API is told 250, so the returned path is
         ' always followed by a NUL, and Left cuts the string there.
-        tFolder = New String(CType(Chr(0), Char), 255)
+        tFolder = New String(Chr(0), 255)
         nResult = GetTempPathA(250, tFolder)
         tFolder = Left(tFolder, InStr(tFolder, Chr(0)) - 1)
         If bDebugMode Then dfile.WriteLine("tFolder=" & tFolder)
@@ -336,7 +336,7 @@ Partial Public Class Outladdin
             obsalinMaskId = myObsalin.LookupMaskName(sTargetA)
         End If
         If bDebugMode Then dfile.WriteLine("obsalinMaskId=" & Str(obsalinMaskId))
-        k.dwOSVersionInfoSize = Len(k)
+        osinfo.dwOSVersionInfoSize = Len(osinfo)
 
         If bDebugMode Then dfile.WriteLine("Call function SaveItem")
         SaveItem(OutlMode, obsalinMaskId, tFolder, Item, obsalinEntry, myObsalinName, MyObsalinDest)

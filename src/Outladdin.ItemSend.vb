@@ -2,10 +2,6 @@ Imports System.Runtime.InteropServices
 Imports Microsoft.Office.Interop
 Partial Public Class Outladdin
 
-#Region "CodeFromOtherParts"
-
-#End Region
-
     ''' <summary>
     ''' Archives the item being sent, or the selected item when bAutoSaveBtnClicked is set. Setting
     ''' Cancel to True stops the send. Every early exit that leaves Cancel alone lets the mail go
@@ -19,7 +15,7 @@ Partial Public Class Outladdin
         Dim OSinfo As OSVERSIONINFO
         Dim TypeOfItem As String
         Dim arcId As Integer
-        Dim DestOld As String
+        Dim activeUser As String
         Dim myObsalinMaskId As Integer
 
         OSinfo.dwBuildNumber = 0
@@ -68,19 +64,19 @@ Partial Public Class Outladdin
                 End If
             End If
         End If
-        DestOld = GetActiveUser()
+        activeUser = GetActiveUser()
 
         If bDebugMode Then
-            dfile.WriteLine("Active User =" & DestOld)
+            dfile.WriteLine("Active User =" & activeUser)
         End If
 
-        If DestOld = "" Then
+        If activeUser = "" Then
             If bDebugMode Then
                 dfile.WriteLine("No active user")
             End If
             ' OK sends the mail without archiving, and any other answer blocks the send.
-            Dim bdo As Integer = MsgBox(OL_ObsalinNotActivate & vbCrLf & OL_QuestionMsg, vbOKCancel Or vbMsgBoxSetForeground, OL_TransferDlgTitle)
-            If bdo = vbOK Then
+            Dim answer As Integer = MsgBox(OL_ObsalinNotActivate & vbCrLf & OL_QuestionMsg, vbOKCancel Or vbMsgBoxSetForeground, OL_TransferDlgTitle)
+            If answer = vbOK Then
                 Exit Sub
             Else
                 Cancel = True
@@ -107,8 +103,8 @@ Partial Public Class Outladdin
             End If
             ' Same choice as for a missing user: OK sends unarchived, and the other answer blocks
             ' the send.
-            Dim bdo As Integer = MsgBox(OL_ObsalinNotActivate & vbCrLf & OL_QuestionMsg, vbOKCancel Or vbMsgBoxSetForeground, OL_TransferDlgTitle)
-            If bdo = vbOK Then
+            Dim answer As Integer = MsgBox(OL_ObsalinNotActivate & vbCrLf & OL_QuestionMsg, vbOKCancel Or vbMsgBoxSetForeground, OL_TransferDlgTitle)
+            If answer = vbOK Then
                 Exit Sub
             Else
                 Cancel = True
@@ -162,9 +158,9 @@ Partial Public Class Outladdin
 
                 myObsalin.BringToFront()
 
-                Dim bAddSumDoc As Boolean
+                Dim bStartEntryFound As Boolean
 
-                bAddSumDoc = False
+                bStartEntryFound = False
 
                 ' When the tree view starts at "*", the entry currently selected in the archive
                 ' client becomes the start of the tree. An object type of 254 or more is replaced
@@ -181,11 +177,11 @@ Partial Public Class Outladdin
                                 DestId = myObsalin.ObjMainParent
                             End If
                             myObsalin.SaveObject(2)
-                            bAddSumDoc = True
+                            bStartEntryFound = True
                         End If
                     End If
                 End If
-                If bAddSumDoc Then
+                If bStartEntryFound Then
                     arcId = myObsalin.DoSelArcTreeEx(0, OL_MailSave, 1, 1, DestId)
                 Else
                     arcId = myObsalin.DoSelArcTree(0, OL_MailSave, 1, 1)
@@ -232,11 +228,11 @@ Partial Public Class Outladdin
                 dfile.WriteLine("Check target: " & tFolder)
             End If
 
-            Dim iter As Integer
-            iter = myObsalin.LookupIndex(tFolder)
+            Dim targetId As Integer
+            targetId = myObsalin.LookupIndex(tFolder)
             ' An index below 1 means the path was not found. The handler returns without setting
             ' Cancel.
-            If iter < 1 Then
+            If targetId < 1 Then
                 If bDebugMode Then
                     dfile.WriteLine("Target index not found")
                 End If

@@ -10,7 +10,7 @@ Partial Public Class Outladdin
     ''' </summary>
     Private Function ReadIni()
         Dim buf, KeyProf, KeyOffice, KeyProfWow, KeyOfficeWow, sLanguage As String
-        Dim sTmp, inifile As String
+        Dim inifile As String
         Dim sObjTitle As String
         Dim iPrimLang As Integer
 
@@ -86,7 +86,6 @@ Partial Public Class Outladdin
             buf = GetKeyValueEx(HKEY_LOCAL_MACHINE, KeyOffice, "ClientPath")
         End If
         If bDebugMode = True Then dfile.WriteLine("ClientPath=" & buf)
-        sTmp = Space(1024)
         If bDebugMode = True Then dfile.WriteLine("sTmp = " & buf)
         inifile = buf & "ObsalinMakro.ini"
         ' The ini file is always taken from the folder of the running add-in assembly. An assembly

@@ -14,11 +14,11 @@ Partial Public Class Outladdin
         Dim myReciStr As String
         Dim myObsalinField As Integer
         Dim myReci As Object
-        Dim myObsalinVers As Integer
+        Dim myOutlType As Integer
         Dim myObsalinId As Integer
         Dim myTempName As String
         Dim myResult As Integer
-        Dim myShortMask As String
+        Dim myObjShort As String
         Dim myObsalinName As String
         Dim myChooser As Integer
         Dim FnlUrl As String
@@ -27,7 +27,7 @@ Partial Public Class Outladdin
         Dim PropertyUrl As String
         Dim XDocsTarget As String
         Dim MyAccessor As Outlook.PropertyAccessor
-        Dim curDocItem As Integer
+        Dim curBodyFormat As Integer
         Dim nrAtt As Object
         Dim myAttachment As Object
         Dim ndxAttach As Integer
@@ -41,19 +41,19 @@ Partial Public Class Outladdin
         If bDebugMode Then dfile.WriteLine("OutlMode = " & Str(OutlMode))
         If bDebugMode Then dfile.WriteLine("OutlItem = " & OutlItem.Subject)
 
-        ' Modes 5 to 7 match no case, so myObsalinVers stays olTXT and myFilExt stays empty.
+        ' Modes 5 to 7 match no case, so myOutlType stays olTXT and myFilExt stays empty.
         Select Case OutlMode
             Case 1, 8, 9
-                If sUseUniCodeMsgFormat = "1" Then myObsalinVers = Outlook.OlSaveAsType.olMSGUnicode Else myObsalinVers = Outlook.OlSaveAsType.olMSG
+                If sUseUniCodeMsgFormat = "1" Then myOutlType = Outlook.OlSaveAsType.olMSGUnicode Else myOutlType = Outlook.OlSaveAsType.olMSG
                 myFilExt = "msg"
             Case 2
-                myObsalinVers = Outlook.OlSaveAsType.olTXT
+                myOutlType = Outlook.OlSaveAsType.olTXT
                 myFilExt = "txt"
             Case 3
-                myObsalinVers = Outlook.OlSaveAsType.olTXT
+                myOutlType = Outlook.OlSaveAsType.olTXT
                 myFilExt = "txt"
             Case 4
-                myObsalinVers = Outlook.OlSaveAsType.olTXT
+                myOutlType = Outlook.OlSaveAsType.olTXT
                 myFilExt = "txt"
         End Select
         ' The trailing backslash is required because file names are appended directly. Since
@@ -64,17 +64,17 @@ Partial Public Class Outladdin
 
         If sUseHtmlInsteadOfTxt = "1" Then
             If bDebugMode Then dfile.WriteLine("UseHtmlInsteadOfTxt")
-            If myObsalinVers = Outlook.OlSaveAsType.olTXT Then
+            If myOutlType = Outlook.OlSaveAsType.olTXT Then
                 ' When the Outlook version string starts with "12.", text modes save MHTML
                 ' instead of HTML.
                 If StrComp("12.", Microsoft.VisualBasic.Left(OutlookApplication_definst.Version, 3)) = 0 Then
                     If bDebugMode Then dfile.WriteLine("Set to MHT")
                     myFilExt = "mht"
-                    myObsalinVers = Outlook.OlSaveAsType.olMHTML
+                    myOutlType = Outlook.OlSaveAsType.olMHTML
                 Else
                     If bDebugMode Then dfile.WriteLine("Set to HTML")
                     myFilExt = "html"
-                    myObsalinVers = Outlook.OlSaveAsType.olHTML
+                    myOutlType = Outlook.OlSaveAsType.olHTML
                 End If
             End If
         End If
@@ -148,9 +148,9 @@ Partial Public Class Outladdin
             myObsalin.ObjShort = "[A] " & myObsalin.ObjShort.ToString
         End If
 
-        ' myShortMask keeps the subject, with its optional "[A] " prefix, for info messages and as
+        ' myObjShort keeps the subject, with its optional "[A] " prefix, for info messages and as
         ' the base for attachment short names.
-        myShortMask = myObsalin.ObjShort
+        myObjShort = myObsalin.ObjShort
 
         ' Only modes 1, 2, 3, 8 and 9 write a main document. The other modes go on with myChooser
         ' set to 1.
@@ -164,7 +164,7 @@ Partial Public Class Outladdin
                 Err.Clear()
                 On Error GoTo 0
             End If
-            If myObsalinVers = Outlook.OlSaveAsType.olMSG Or myObsalinVers = Outlook.OlSaveAsType.olMSGUnicode Then
+            If myOutlType = Outlook.OlSaveAsType.olMSG Or myOutlType = Outlook.OlSaveAsType.olMSGUnicode Then
                 If TypeName(OutlItem) <> "PostItem" Then
                     If TypeName(OutlItem) <> "ReportItem" Then
                         If UCase(OutlItem.MessageClass) <> "IPM.NOTE.SMIME" Then
@@ -179,41 +179,40 @@ Partial Public Class Outladdin
             End If
             ' Saving as HTML needs an HTML body. The format is switched only for the SaveAs
             ' call and then set back.
-            If myObsalinVers = Outlook.OlSaveAsType.olHTML Then
-                curDocItem = OutlItem.BodyFormat
-                If curDocItem <> Outlook.OlBodyFormat.olFormatHTML Then
+            If myOutlType = Outlook.OlSaveAsType.olHTML Then
+                curBodyFormat = OutlItem.BodyFormat
+                If curBodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
                     OutlItem.BodyFormat = Outlook.OlBodyFormat.olFormatHTML
-                    OutlItem.SaveAs(myTempName, myObsalinVers)
-                    OutlItem.BodyFormat = curDocItem
+                    OutlItem.SaveAs(myTempName, myOutlType)
+                    OutlItem.BodyFormat = curBodyFormat
                 Else
-                    OutlItem.SaveAs(myTempName, myObsalinVers)
+                    OutlItem.SaveAs(myTempName, myOutlType)
                 End If
             Else
-                OutlItem.SaveAs(myTempName, myObsalinVers)
+                OutlItem.SaveAs(myTempName, myOutlType)
             End If
         End If
 
         If bDebugMode Then dfile.WriteLine("ObjMemo=OutlItem.Body")
 
 
-        myAttachment = OutlItem
         On Error Resume Next
         Err.Clear()
         ' The memo holds the attachment list followed by at most iMaxBodyCharacters of the body.
         ' For example, with a limit of 2000 and a 5000-character body, only the first 2000
         ' characters are kept. A limit of 0 or less leaves ObjMemo unset.
         If iMaxBodyCharacters > 0 Then
-            myObsalin.ObjMemo = CollectAttachments(myAttachment) & Microsoft.VisualBasic.Left(OutlItem.Body, iMaxBodyCharacters)
+            myObsalin.ObjMemo = CollectAttachments(OutlItem) & Microsoft.VisualBasic.Left(OutlItem.Body, iMaxBodyCharacters)
         End If
         ' The log marks a failed body read as a signed or encrypted item. The read is retried once
         ' with a plain text body, and the original format is restored afterwards.
         If Err.Number Then
             If bDebugMode Then dfile.WriteLine("Error mail body object, maybe signated or crypted.")
             If iMaxBodyCharacters > 0 Then
-                curDocItem = OutlItem.BodyFormat
+                curBodyFormat = OutlItem.BodyFormat
                 OutlItem.BodyFormat = Outlook.OlBodyFormat.olFormatPlain
-                myObsalin.ObjMemo = CollectAttachments(myAttachment) & Microsoft.VisualBasic.Left(OutlItem.Body, iMaxBodyCharacters)
-                OutlItem.BodyFormat = curDocItem
+                myObsalin.ObjMemo = CollectAttachments(OutlItem) & Microsoft.VisualBasic.Left(OutlItem.Body, iMaxBodyCharacters)
+                OutlItem.BodyFormat = curBodyFormat
             End If
         End If
         On Error GoTo 0
@@ -401,7 +400,7 @@ Partial Public Class Outladdin
                     If bDebugMode Then dfile.WriteLine("ActionKey changed, move to archive, id=" & Str(myObsalin.ActionKey))
                     myChooser = myObsalin.MoveToArchive("#" & myObsalin.ActionKey)
                     If myChooser = 1 Then
-                        ShowInfoMsg("OBSALIN", myShortMask, "")
+                        ShowInfoMsg("OBSALIN", myObjShort, "")
                         myObsalin.RunObsalinScript("OBSALIN_VBA_ARCHIVED")
                     Else
                         bDelItem = False
@@ -499,7 +498,7 @@ Partial Public Class Outladdin
                                         End If
                                     End If
                                 End If
-                                ShowInfoMsg("OBSALIN", myShortMask, "")
+                                ShowInfoMsg("OBSALIN", myObjShort, "")
                             Else
                                 bDelItem = False
                             End If
@@ -541,7 +540,7 @@ Partial Public Class Outladdin
                                         End If
                                     End If
                                 End If
-                                ShowInfoMsg("OBSALIN", myShortMask, "")
+                                ShowInfoMsg("OBSALIN", myObjShort, "")
                             Else
                                 bDelItem = False
                             End If
@@ -786,11 +785,11 @@ attend:
                         End If
                     End If
 
-                    If bDebugMode Then dfile.WriteLine("ObjShort=" & myShortMask.ToString & " ( " & myAttachment.DisplayName.ToString & " )")
+                    If bDebugMode Then dfile.WriteLine("ObjShort=" & myObjShort & " ( " & myAttachment.DisplayName.ToString & " )")
 
                     ' The short name is the main short name plus the display name, for example
                     ' "[A] Offer ( price.xlsx )".
-                    myObsalin.ObjShort = myShortMask.ToString & " ( " & myAttachment.DisplayName.ToString & " )"
+                    myObsalin.ObjShort = myObjShort & " ( " & myAttachment.DisplayName.ToString & " )"
 
                     If (ELOproduct = "ELOprofessional" And myObsalin.Version >= 400034) Or (ELOproduct = "ELOoffice" And myObsalin.Version >= 600000) Then
                         If bDebugMode Then dfile.WriteLine("Set ObjTypeEx")
@@ -833,7 +832,7 @@ attend:
 
                     If bDebugMode Then dfile.WriteLine("MoveToArchive, id=" & Str(ParentId))
                     If myObsalin.MoveToArchive("#" & ParentId) = 1 Then
-                        ShowInfoMsg("OBSALIN", myShortMask, "")
+                        ShowInfoMsg("OBSALIN", myObjShort, "")
                     Else
                         bDelItem = False
                         Kill(myObsalin.ActivePostFile)
