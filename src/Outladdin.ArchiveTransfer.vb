@@ -11,14 +11,14 @@ Partial Public Class Outladdin
 
     Sub objCBButton_Click(ByRef CancelDefault As Boolean)
         Dim MainObjId As Integer
-        Dim k, x, y, res As Integer
+        Dim ViewNo, x, DestId, ProductIs As Integer
         Dim osinfo As OSVERSIONINFO
         osinfo.dwBuildNumber = 0
         osinfo.dwMajorVersion = 0
         osinfo.dwMinorVersion = 0
         osinfo.dwPlatformID = 0
         osinfo.szCSDVersion = ""
-        Dim z As Integer
+        Dim ObjType As Integer
         Dim MailExt As String
         Dim m As Short
         Dim mi As Integer
@@ -101,20 +101,20 @@ Partial Public Class Outladdin
 
         'Search for active OBSALIN
         If bDebugMode Then dfile.WriteLine("Call function GetActiveOBSALIN")
-        ' res selects the client. 1 creates the ELOprofessional object and reads its Syslog path
+        ' ProductIs selects the client. 1 creates the ELOprofessional object and reads its Syslog path
         ' under Obsalin32.1. 2 does the same for ELOoffice under Obsalin32.2. 0 leaves myObsalin unset and
         ' PostBoxDir empty.
-        res = GetActiveOBSALIN
+        ProductIs = GetActiveOBSALIN
 
         'Creating OBSALIN OLE object
         If bDebugMode Then dfile.WriteLine("Call function CreateObsalinObject")
 
-        If res = 1 Then
+        If ProductIs = 1 Then
             myObsalin = CreateObject(GetObsalinProgId("ELOprofessional"))
             ELOproduct = "ELOprofessional"
             PostBoxDir = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\Obsalin32.1\Options", "Syslog").ToString
         End If
-        If res = 2 Then
+        If ProductIs = 2 Then
             myObsalin = CreateObject(GetObsalinProgId("ELOoffice"))
             ELOproduct = "ELOoffice"
             PostBoxDir = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\Obsalin32.2\Options", "Syslog").ToString
@@ -146,7 +146,7 @@ Partial Public Class Outladdin
         If bDebugMode Then dfile.WriteLine("ELOproduct = " & ELOproduct)
 
         ' With no client found only the message is shown, and control falls through to EXIT_SUB.
-        If res = 0 Then
+        If ProductIs = 0 Then
             x = MsgBox(OL_StartOBSALIN, , OL_TransferDlgTitle)
         Else
             'If OBSALIN runs try to run script OBSALIN_MAILBTNCLICK
@@ -193,15 +193,15 @@ Partial Public Class Outladdin
             End If
 
             'Select OBSALIN view
-            k = myObsalin.SelectView(0)
+            ViewNo = myObsalin.SelectView(0)
 
             'If selection failed -> exit sub
-            If k < 0 Then
-                ' k keeps the view number from SelectView(0) and steers the rest. With 1 the
+            If ViewNo < 0 Then
+                ' ViewNo keeps the view number from SelectView(0) and steers the rest. With 1 the
                 ' current client entry is the target and the postbox branch files the item. Above
                 ' 1 without QueryReg, the script branch is used. With 3, ClickOn("ReloadPL") runs
                 ' after the loop. A second SelectView call in the tree dialog path can overwrite
-                ' k.
+                ' ViewNo.
                 x = MsgBox(OL_StartOBSALIN, , "OBSALIN")
                 GoTo EXIT_SUB
             End If
@@ -325,7 +325,7 @@ Partial Public Class Outladdin
                         ' exit passes EXIT_SUB, which restores LockTime.
                         p = ChangeLockTime(0, 0)
 
-                        If QueryReg And ((res = 1) Or ((res = 2) And (myObsalin.Version >= 500000))) Then
+                        If QueryReg And ((ProductIs = 1) Or ((ProductIs = 2) And (myObsalin.Version >= 500000))) Then
                             If bDebugMode Then dfile.WriteLine("Start DoSelArcTree")
 
                             'Make OBSALIN always on top
@@ -336,29 +336,29 @@ Partial Public Class Outladdin
 
                             If bDebugMode Then dfile.WriteLine("Check for DoSelArcTreeEx function")
                             If bDebugMode Then dfile.WriteLine("OBSALINVersion = " & myObsalin.Version)
-                            If (res = 1) And (myObsalin.Version >= 400243) And (sTreeViewStart = "*") Then
+                            If (ProductIs = 1) And (myObsalin.Version >= 400243) And (sTreeViewStart = "*") Then
                                 If bDebugMode Then dfile.WriteLine("DoSelArcTreeEx ok")
-                                ' This second SelectView result overwrites k, which later picks
+                                ' This second SelectView result overwrites ViewNo, which later picks
                                 ' the transfer branch. A start entry is taken only for views 1, 2
                                 ' and 4 and a positive current id.
-                                k = myObsalin.SelectView(0)
-                                If (k = 1) Or (k = 2) Or (k = 4) Then
+                                ViewNo = myObsalin.SelectView(0)
+                                If (ViewNo = 1) Or (ViewNo = 2) Or (ViewNo = 4) Then
                                     If bDebugMode Then dfile.WriteLine("ObsalinView ok")
-                                    y = myObsalin.GetEntryId(-1)
-                                    If y > 0 Then
+                                    DestId = myObsalin.GetEntryId(-1)
+                                    If DestId > 0 Then
                                         If bDebugMode Then dfile.WriteLine("ObjId > 0")
 
                                         myObsalin.SaveObject(1)
 
                                         If bDebugMode Then dfile.WriteLine("Call PrepareObjectEx with ObjId")
 
-                                        z = myObsalin.PrepareObjectEx(y, 0, 0)
+                                        ObjType = myObsalin.PrepareObjectEx(DestId, 0, 0)
 
                                         'Use ObjMainPartent if ObjId = Body
-                                        z = myObsalin.ObjTypeEx
+                                        ObjType = myObsalin.ObjTypeEx
                                         ' For type 254 or above the start id is replaced by
                                         ' ObjMainParent.
-                                        If z >= 254 Then y = myObsalin.ObjMainParent
+                                        If ObjType >= 254 Then DestId = myObsalin.ObjMainParent
 
                                         myObsalin.SaveObject(2)
 
@@ -371,16 +371,16 @@ Partial Public Class Outladdin
                             'Mark last OBSALIN object
                             If bStartEntryFound Then
                                 If bDebugMode Then dfile.WriteLine("Call function DoSelArcTreeEx")
-                                If bDebugMode Then dfile.WriteLine("ObjId = " & Str(y))
-                                y = myObsalin.DoSelArcTreeEx(0, OL_MailSave, 1, 1, y)
+                                If bDebugMode Then dfile.WriteLine("ObjId = " & Str(DestId))
+                                DestId = myObsalin.DoSelArcTreeEx(0, OL_MailSave, 1, 1, DestId)
                             Else
                                 If bDebugMode Then dfile.WriteLine("Call function DoSelArcTree")
-                                y = myObsalin.DoSelArcTree(0, OL_MailSave, 1, 1)
+                                DestId = myObsalin.DoSelArcTree(0, OL_MailSave, 1, 1)
                             End If
 
                             ' 0 from the tree dialog means no folder was chosen, so nothing is
                             ' filed.
-                            If y = 0 Then
+                            If DestId = 0 Then
                                 If bDebugMode Then dfile.WriteLine("Return from DoSelArcTree = 0, exit sub")
                                 GoTo EXIT_SUB
                             End If
@@ -391,22 +391,22 @@ Partial Public Class Outladdin
                             ' the current client entry, or 1 when nothing is selected, replaced by
                             ' ObjMainParent for types 254 and above. Other views go straight to
                             ' the transfer without a target check.
-                            If k = 1 Then
+                            If ViewNo = 1 Then
                                 If bDebugMode Then dfile.WriteLine("ObsalinView = 1")
 
-                                y = myObsalin.GetEntryId(-1)
+                                DestId = myObsalin.GetEntryId(-1)
 
-                                If y = 0 Then
+                                If DestId = 0 Then
                                     If bDebugMode Then dfile.WriteLine("No selection -> ObjId = 1")
-                                    y = 1
+                                    DestId = 1
                                 End If
 
-                                z = myObsalin.PrepareObjectEx(y, 0, 0)
+                                ObjType = myObsalin.PrepareObjectEx(DestId, 0, 0)
                                 'Use ObjMainPartent if ObjId = Body
-                                z = myObsalin.ObjTypeEx
-                                If z >= 254 Then
+                                ObjType = myObsalin.ObjTypeEx
+                                If ObjType >= 254 Then
                                     If bDebugMode Then dfile.WriteLine("objType >= 254 -> get parent")
-                                    y = myObsalin.ObjMainParent
+                                    DestId = myObsalin.ObjMainParent
                                 End If
                             Else
                                 If bDebugMode Then dfile.WriteLine("ArchiveNotSelected")
@@ -414,9 +414,9 @@ Partial Public Class Outladdin
                             End If
                         End If
 
-                        If bDebugMode Then dfile.WriteLine("PrepareObject, ID = " & Str(y))
-                        z = myObsalin.PrepareObjectEx(y, 0, 0)
-                        z = myObsalin.ObjTypeEx
+                        If bDebugMode Then dfile.WriteLine("PrepareObject, ID = " & Str(DestId))
+                        ObjType = myObsalin.PrepareObjectEx(DestId, 0, 0)
+                        ObjType = myObsalin.ObjTypeEx
 
                         'Have to use MinDocLevel-1, otherwise a category cannot be selected. Example: Have defined level 3 as mininmum, in this case level 2 is the first selectable level
                         If CInt(myObsalin.MinDocLevel) = 253 Then
@@ -433,7 +433,7 @@ Partial Public Class Outladdin
                         ' MinDocLevelParent 2 a target of type 1 is refused.
                         If Dir(PostBoxDir & "OBSALINScripts\OBSALIN_MAILBTNDEST.vbs") = "" Then
                             If bDebugMode Then dfile.WriteLine("No Script OBSALIN_MAILBTNDEST.vbs")
-                            If (z < MinDocLevelParent) Or ((z >= 254) And (z < 9999)) Then
+                            If (ObjType < MinDocLevelParent) Or ((ObjType >= 254) And (ObjType < 9999)) Then
 
                                 If ConfigFrm.OnlyMailbox.CheckState = 0 Then
                                     If bDebugMode Then dfile.WriteLine("Only Mailbox is not selected")
@@ -504,7 +504,7 @@ START_TRANSFER:
                 'Save as file
                 'If toolbar mode = 1,2,3 and main dialog, do copy first and then call fast entry dialog
 
-                If OutlMode < 4 Or OutlMode = 8 Or OutlMode = 9 Or Not (k = 1) Then
+                If OutlMode < 4 Or OutlMode = 8 Or OutlMode = 9 Or Not (ViewNo = 1) Then
 
                     If bDebugMode Then dfile.WriteLine("OutlMode <> 4 Or OutlMode= 8 or OBSALINView <> 1")
                     If bDebugMode Then dfile.WriteLine("Save as, file = " & TempPath1)
@@ -862,7 +862,7 @@ RECI_DONE:
 
                 'If OBSALIN runs as windows application, we have to get any object and delete them to avoid
                 'conflicts with transfer dialog
-                If (k > 1) And Not QueryReg Then
+                If (ViewNo > 1) And Not QueryReg Then
 
                     ' Script branch, taken for views above 1 without QueryReg, where
                     ' OBSALIN_OfficeMacro_Dest decides the target. View 1 and QueryReg use the postbox
@@ -910,7 +910,7 @@ RECI_DONE:
                         FileObjId = False
                         If myObsalin.ActionKey > 0 Then
                             FileObjId = True
-                            y = myObsalin.ActionKey
+                            DestId = myObsalin.ActionKey
                         End If
 
                         If ConfigFrm.ShowIndexForm.CheckState Then
@@ -941,10 +941,10 @@ RECI_DONE:
                         End If
                         ' Only a script-provided id moves the entry, and id 0 becomes 1.
                         If FileObjId Then
-                            If y = 0 Then
-                                y = 1      'If no selection, archive A = Postbox
+                            If DestId = 0 Then
+                                DestId = 1      'If no selection, archive A = Postbox
                             End If
-                            myObsalin.MoveToArchive("#" & CStr(y))
+                            myObsalin.MoveToArchive("#" & CStr(DestId))
                         End If
 
                         If (OutlMode = 5) Or (OutlMode = 6) Or (OutlMode = 7) Then
@@ -1228,22 +1228,22 @@ CONTINUE_ATT_LOOP:
                                         MsgBox("Error in script OBSALIN_OfficeMacro_Dest")
                                         GoTo EXIT_SUB
                                     Else
-                                        y = myObsalin.ActionKey
+                                        DestId = myObsalin.ActionKey
                                     End If
                                 End If
 
                                 ' Runs only when the first script neither aborted nor set a
-                                ' target. ScriptActionKey passes the current target y into
+                                ' target. ScriptActionKey passes the current target DestId into
                                 ' OBSALIN_MAILBTNDEST for this one run and is cleared again
-                                ' afterwards. A positive ActionKey from it replaces y, and -1
+                                ' afterwards. A positive ActionKey from it replaces DestId, and -1
                                 ' discards the post file below.
                                 If myObsalin.ActionKey = 0 Then
-                                    myObsalin.ScriptActionKey = y
+                                    myObsalin.ScriptActionKey = DestId
                                     myObsalin.RunObsalinScript("OBSALIN_MAILBTNDEST")
                                     myObsalin.ScriptActionKey = 0
                                     If myObsalin.ActionKey > 0 Then
-                                        y = myObsalin.ActionKey
-                                        If bDebugMode Then dfile.WriteLine("Script OBSALIN_MAILBTNDEST found, ObjId = " & Str(y))
+                                        DestId = myObsalin.ActionKey
+                                        If bDebugMode Then dfile.WriteLine("Script OBSALIN_MAILBTNDEST found, ObjId = " & Str(DestId))
                                     End If
                                 End If
 
@@ -1255,14 +1255,14 @@ CONTINUE_ATT_LOOP:
                                     If bDebugMode Then dfile.WriteLine("Add empty Postfile ")
                                     myObsalin.AddPostboxFile("")
 
-                                    If bDebugMode Then dfile.WriteLine("Move to archive, id = " & CStr(y))
-                                    If y = 0 Then
-                                        y = 1 'Obsalin Postbox
+                                    If bDebugMode Then dfile.WriteLine("Move to archive, id = " & CStr(DestId))
+                                    If DestId = 0 Then
+                                        DestId = 1 'Obsalin Postbox
                                     End If
                                     ' Target 0 becomes 1, and MoveToArchive takes the id in the
                                     ' form #id, for example #1234. Its result becomes
                                     ' AttachmentRes, where a positive value counts as success.
-                                    AttachmentRes = myObsalin.MoveToArchive("#" & CStr(y))
+                                    AttachmentRes = myObsalin.MoveToArchive("#" & CStr(DestId))
 
                                     If bDebugMode Then dfile.WriteLine("Result from MoveToArchive = " & CStr(AttachmentRes))
                                 End If
@@ -1601,20 +1601,20 @@ NEXT_INSERT_ATT:
                                                     MsgBox("Error in script OBSALIN_OfficeMacro_Dest")
                                                     GoTo EXIT_SUB
                                                 Else
-                                                    y = myObsalin.ActionKey
+                                                    DestId = myObsalin.ActionKey
                                                 End If
                                             End If
 
                                             If myObsalin.ActionKey = 0 Then
-                                                ' y still holds the target of the main document
+                                                ' DestId still holds the target of the main document
                                                 ' here, so every attachment goes to the same folder
                                                 ' unless one of the scripts returns a different id.
-                                                myObsalin.ScriptActionKey = y
+                                                myObsalin.ScriptActionKey = DestId
                                                 myObsalin.RunObsalinScript("OBSALIN_MAILBTNDEST")
                                                 myObsalin.ScriptActionKey = 0
                                                 If myObsalin.ActionKey > 0 Then
-                                                    y = myObsalin.ActionKey
-                                                    If bDebugMode Then dfile.WriteLine("Script OBSALIN_MAILBTNDEST found, ObjId = " & Str(y))
+                                                    DestId = myObsalin.ActionKey
+                                                    If bDebugMode Then dfile.WriteLine("Script OBSALIN_MAILBTNDEST found, ObjId = " & Str(DestId))
                                                 End If
                                             End If
 
@@ -1628,7 +1628,7 @@ NEXT_INSERT_ATT:
 
                                                 ' A failed move clears bDelItem and removes the post
                                                 ' file, and the link below is still attempted.
-                                                If myObsalin.MoveToArchive("#" & CStr(y)) = 1 Then
+                                                If myObsalin.MoveToArchive("#" & CStr(DestId)) = 1 Then
                                                     If bDebugMode Then dfile.WriteLine("Moved to archive ok")
                                                     ShowInfoMsg("OBSALIN", sObjShort, "Att: " & MyAtt.DisplayName)
                                                 Else
@@ -1694,7 +1694,7 @@ NextMISEL:
             End If
 
             ' View 3 gets one ClickOn("ReloadPL") after all items.
-            If k = 3 Then
+            If ViewNo = 3 Then
                 If bDebugMode Then dfile.WriteLine("ClickOn ReloadPL")
 
                 myObsalin.ClickOn("ReloadPL")

@@ -22,17 +22,17 @@ Partial Public Class Outladdin
         Dim myObsalinName As String
         Dim myChooser As Integer
         Dim FnlUrl As String
-        Dim myDist, myUpl As Integer
+        Dim myMainObjId, myUpl As Integer
         Dim i, x As Integer
         Dim PropertyUrl As String
-        Dim XDocsTarget As String
+        Dim NewText As String
         Dim MyAccessor As Outlook.PropertyAccessor
         Dim curBodyFormat As Integer
         Dim nrAtt As Object
         Dim myAttachment As Object
         Dim ndxAttach As Integer
         Dim SndFilFull As String
-        Dim dummyGuid As String
+        Dim GuidStr As String
 
         FnlUrl = ""
         myFilExt = ""
@@ -477,9 +477,9 @@ Partial Public Class Outladdin
                                                 If bDebugMode Then dfile.WriteLine("Write field ObsalinArchived")
 
                                                 Functions.ID = myObsalin.GetEntryId(-2)
-                                                dummyGuid = myObsalin.GetGuidFromObj(Functions.ID)
+                                                GuidStr = myObsalin.GetGuidFromObj(Functions.ID)
 
-                                                If bDebugMode Then dfile.WriteLine("Obsalin guid=" & dummyGuid)
+                                                If bDebugMode Then dfile.WriteLine("Obsalin guid=" & GuidStr)
 
                                                 'write eloarchived field
                                                 PropertyUrl = "http://schemas.microsoft.com/mapi/string/{00020329-0000-0000-C000-000000000046}/ObsalinArchived"
@@ -487,11 +487,11 @@ Partial Public Class Outladdin
                                                 ' string>~<guid>". It is written to a named string
                                                 ' property in the MAPI public-strings property set,
                                                 ' and the second Save persists it.
-                                                XDocsTarget = "0" & "~" & GetTimeStr() & "~" & dummyGuid
+                                                NewText = "0" & "~" & GetTimeStr() & "~" & GuidStr
                                                 MyAccessor = OutlItem.PropertyAccessor
-                                                MyAccessor.SetProperty(PropertyUrl, XDocsTarget)
+                                                MyAccessor.SetProperty(PropertyUrl, NewText)
 
-                                                If bDebugMode Then dfile.WriteLine("Written: " & XDocsTarget)
+                                                If bDebugMode Then dfile.WriteLine("Written: " & NewText)
                                                 OutlItem.Save()
                                                 If bDebugMode Then dfile.WriteLine("Data updated")
                                             End If
@@ -523,17 +523,17 @@ Partial Public Class Outladdin
                                                 If bDebugMode Then dfile.WriteLine("Write field ObsalinArchived")
 
                                                 Functions.ID = myObsalin.GetEntryId(-2)
-                                                dummyGuid = myObsalin.GetGuidFromObj(Functions.ID)
+                                                GuidStr = myObsalin.GetGuidFromObj(Functions.ID)
 
-                                                If bDebugMode Then dfile.WriteLine("Obsalin guid=" & dummyGuid)
+                                                If bDebugMode Then dfile.WriteLine("Obsalin guid=" & GuidStr)
 
                                                 'write eloarchived field
                                                 PropertyUrl = "http://schemas.microsoft.com/mapi/string/{00020329-0000-0000-C000-000000000046}/ObsalinArchived"
-                                                XDocsTarget = "0" & "~" & GetTimeStr() & "~" & dummyGuid
+                                                NewText = "0" & "~" & GetTimeStr() & "~" & GuidStr
                                                 MyAccessor = OutlItem.PropertyAccessor
-                                                MyAccessor.SetProperty(PropertyUrl, XDocsTarget)
+                                                MyAccessor.SetProperty(PropertyUrl, NewText)
 
-                                                If bDebugMode Then dfile.WriteLine("Written: " & XDocsTarget)
+                                                If bDebugMode Then dfile.WriteLine("Written: " & NewText)
                                                 OutlItem.Save()
                                                 If bDebugMode Then dfile.WriteLine("Data updated")
                                             End If
@@ -552,9 +552,9 @@ Partial Public Class Outladdin
                     End If
                 End If
 
-                ' myDist keeps the id of the main document. Attachment documents in modes 3, 4, 6
+                ' myMainObjId keeps the id of the main document. Attachment documents in modes 3, 4, 6
                 ' and 8 are linked to it.
-                myDist = myObsalin.GetEntryId(-2)
+                myMainObjId = myObsalin.GetEntryId(-2)
 
                 If OutlMode = 5 Or OutlMode = 6 Or OutlMode = 7 Then
                     If bDebugMode Then dfile.WriteLine("Kill temporary print files")
@@ -839,7 +839,7 @@ attend:
                     End If
 
                     myUpl = myObsalin.GetEntryId(-2)
-                    myChooser = myObsalin.AddLink(myDist, myUpl)
+                    myChooser = myObsalin.AddLink(myMainObjId, myUpl)
 attend2:
                 On Error GoTo -1
                 Next
