@@ -26,7 +26,7 @@ Partial Public Class Outladdin
         Dim DelayCount As Integer
         Dim TempPath As String
         Dim TempPath1 As String
-        Dim PrintMask As String
+        Dim DefaultPrinter As String
         Dim Attachs As Object
         Dim ReciList As String
         Dim GuidStr As String
@@ -61,7 +61,7 @@ Partial Public Class Outladdin
         Dim myPA As PropertyAccessor
         Dim PostBoxId As Integer
         Dim PostBoxId2 As Integer
-        Dim AttachmentRes As Integer
+        Dim TransferRes As Integer
 
         OutlType = ""
         MailExt = ""
@@ -167,7 +167,7 @@ Partial Public Class Outladdin
                     OutlMode = 1
                 Else
                     OutlMode = RegEmpty
-                    If bDebugMode Then dfile.WriteLine("OutlMode from Registry=" & CStr(OutlMode))
+                    If bDebugMode Then dfile.WriteLine("OutlMode from Registry=" & OutlMode)
                 End If
             Else
                 RegEmpty = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ObsalinOutl", "OutlMode").ToString
@@ -176,7 +176,7 @@ Partial Public Class Outladdin
                     OutlMode = 1
                 Else
                     OutlMode = RegEmpty
-                    If bDebugMode Then dfile.WriteLine("OutlMode from Registry=" & CStr(OutlMode))
+                    If bDebugMode Then dfile.WriteLine("OutlMode from Registry=" & OutlMode)
                 End If
             End If
             If bDebugMode Then dfile.WriteLine("ELOproduct = " & ELOproduct)
@@ -206,7 +206,7 @@ Partial Public Class Outladdin
                 GoTo EXIT_SUB
             End If
 
-            If bDebugMode Then dfile.WriteLine("OutlMode " & CStr(OutlMode))
+            If bDebugMode Then dfile.WriteLine("OutlMode " & OutlMode)
 
             Select Case OutlMode
                 Case 1, 8, 9
@@ -286,7 +286,7 @@ Partial Public Class Outladdin
                 End If
             End If
 
-            If bDebugMode Then dfile.WriteLine("OutlMask " & CStr(Mask))
+            If bDebugMode Then dfile.WriteLine("OutlMask " & Mask)
 
             If bDebugMode Then dfile.WriteLine("GetTempPathA")
             ' GetTempPathA writes at most 250 characters into the 255-character buffer, and the
@@ -421,10 +421,10 @@ Partial Public Class Outladdin
                         'Have to use MinDocLevel-1, otherwise a category cannot be selected. Example: Have defined level 3 as mininmum, in this case level 2 is the first selectable level
                         If CInt(myObsalin.MinDocLevel) = 253 Then
                             MinDocLevelParent = CInt(myObsalin.ArchiveDepth) - 2
-                            If bDebugMode Then dfile.WriteLine("MinDocLevel = 254, MinDocLevelParent = " & CStr(MinDocLevelParent))
+                            If bDebugMode Then dfile.WriteLine("MinDocLevel = 254, MinDocLevelParent = " & MinDocLevelParent)
                         Else
                             MinDocLevelParent = myObsalin.MinDocLevel - 1
-                            If bDebugMode Then dfile.WriteLine("MinDocLevelParent = " & CStr(MinDocLevelParent))
+                            If bDebugMode Then dfile.WriteLine("MinDocLevelParent = " & MinDocLevelParent)
                         End If
                         ' The target level check applies only when PostBoxDir has no
                         ' OBSALINScripts\OBSALIN_MAILBTNDEST.vbs. A target whose type is below
@@ -480,7 +480,7 @@ START_TRANSFER:
                 ' original is kept.
                 bDelItem = True
 
-                If bDebugMode Then dfile.WriteLine("SelCount = " & CStr(SelCount))
+                If bDebugMode Then dfile.WriteLine("SelCount = " & SelCount)
 
                 MyItem = objOutlSel.Item(mi)
 
@@ -733,7 +733,7 @@ START_TRANSFER:
 
                             For i = 1 To MyReci.Count
 
-                                If bDebugMode Then dfile.WriteLine("Recipients.Count=" & CStr(MyReci.Count))
+                                If bDebugMode Then dfile.WriteLine("Recipients.Count=" & MyReci.Count)
 
                                 If (i > 1) Then
                                     ReciList = ReciList & "; "
@@ -812,8 +812,8 @@ RECI_DONE:
                 If (OutlMode = 5) Or (OutlMode = 6) Or (OutlMode = 7) Then
                     If bDebugMode Then dfile.WriteLine("Print main document")
 
-                    PrintMask = Space(400)
-                    APIres = GetProfileString("windows", "device", vbNullString, PrintMask, Len(PrintMask))
+                    DefaultPrinter = Space(400)
+                    APIres = GetProfileString("windows", "device", vbNullString, DefaultPrinter, Len(DefaultPrinter))
                     If bDebugMode Then dfile.WriteLine("Looking for grp file in " & sDruckTempPath)
                     PrintModeGrp = CStr(GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\TiffPrinter", "PrintGrpfile"))
                     If bDebugMode Then dfile.WriteLine("GetKeyValue PrintModeGrp=" & PrintModeGrp)
@@ -944,7 +944,7 @@ RECI_DONE:
                             If DestId = 0 Then
                                 DestId = 1      'If no selection, archive A = Postbox
                             End If
-                            myObsalin.MoveToArchive("#" & CStr(DestId))
+                            myObsalin.MoveToArchive("#" & DestId)
                         End If
 
                         If (OutlMode = 5) Or (OutlMode = 6) Or (OutlMode = 7) Then
@@ -1134,7 +1134,7 @@ CONTINUE_ATT_LOOP:
                     'If toolbar mode < 4 do Postboxtransfer
                     If OutlMode <> 4 Then
                         ' Postbox branch, taken for view 1 or with QueryReg set. Mode 4 files no
-                        ' main document, and AttachmentRes is set to 1 so the attachment steps
+                        ' main document, and TransferRes is set to 1 so the attachment steps
                         ' still run.
                         If bDebugMode Then dfile.WriteLine("Mode <> 4, transfer main document")
                         If ConfigFrm.ObsalinObjTypeMail.CheckState = 1 Then
@@ -1165,11 +1165,11 @@ CONTINUE_ATT_LOOP:
                         End If
 
                         If bDebugMode Then dfile.WriteLine("AddPostbox File = " & TempPath1)
-                        AttachmentRes = myObsalin.AddPostboxFile(TempPath1)
+                        TransferRes = myObsalin.AddPostboxFile(TempPath1)
                         ' The info message appears here only with OnlyMailbox checked. Otherwise
                         ' it is shown after the archive move.
-                        If AttachmentRes = 1 And ConfigFrm.OnlyMailbox.CheckState = 1 Then ShowInfoMsg("OBSALIN", sObjShort, "")
-                        If AttachmentRes = 1 Then
+                        If TransferRes = 1 And ConfigFrm.OnlyMailbox.CheckState = 1 Then ShowInfoMsg("OBSALIN", sObjShort, "")
+                        If TransferRes = 1 Then
 
                             If ConfigFrm.cbSavedPrefix.CheckState Then
                                 ' The prefix is added only when its text is not empty.
@@ -1184,11 +1184,11 @@ CONTINUE_ATT_LOOP:
                         End If
                     Else
                         If bDebugMode Then dfile.WriteLine("No transfer main document, res = 1")
-                        AttachmentRes = 1
+                        TransferRes = 1
                     End If
 
                     ' Only a result of 1 from AddPostboxFile counts as success here, as in SaveItem.
-                    If AttachmentRes <> 1 Then
+                    If TransferRes <> 1 Then
                         bDelItem = False
                         x = MsgBox(OL_ErrorMoveToMailbox & ": " & TempPath1 & ", " & PrintFile, , "OBSALIN")
                     Else
@@ -1249,24 +1249,24 @@ CONTINUE_ATT_LOOP:
 
                                 If myObsalin.ActionKey = -1 Then
                                     Kill(myObsalin.ActivePostFile)
-                                    AttachmentRes = 0
+                                    TransferRes = 0
                                 Else
 
                                     If bDebugMode Then dfile.WriteLine("Add empty Postfile ")
                                     myObsalin.AddPostboxFile("")
 
-                                    If bDebugMode Then dfile.WriteLine("Move to archive, id = " & CStr(DestId))
+                                    If bDebugMode Then dfile.WriteLine("Move to archive, id = " & DestId)
                                     If DestId = 0 Then
                                         DestId = 1 'Obsalin Postbox
                                     End If
                                     ' Target 0 becomes 1, and MoveToArchive takes the id in the
                                     ' form #id, for example #1234. Its result becomes
-                                    ' AttachmentRes, where a positive value counts as success.
-                                    AttachmentRes = myObsalin.MoveToArchive("#" & CStr(DestId))
+                                    ' TransferRes, where a positive value counts as success.
+                                    TransferRes = myObsalin.MoveToArchive("#" & DestId)
 
-                                    If bDebugMode Then dfile.WriteLine("Result from MoveToArchive = " & CStr(AttachmentRes))
+                                    If bDebugMode Then dfile.WriteLine("Result from MoveToArchive = " & TransferRes)
                                 End If
-                                If AttachmentRes > 0 Then
+                                If TransferRes > 0 Then
                                     'Bug 11373 fixed in 10.03
                                     If ConfigFrm.cbSavedPrefix.CheckState Then
                                         If Not ConfigFrm.ArchivedPrefix.Text = "" Then
@@ -1323,10 +1323,10 @@ CONTINUE_ATT_LOOP:
                             End If
                         Else
                             If bDebugMode Then dfile.WriteLine("Set res to 1")
-                            AttachmentRes = 1
+                            TransferRes = 1
                         End If
 
-                        If AttachmentRes < 0 Then
+                        If TransferRes < 0 Then
                             bDelItem = False
                             MsgBox(OL_TransferToArchive, , "OBSALIN")
                         Else
@@ -1628,7 +1628,7 @@ NEXT_INSERT_ATT:
 
                                                 ' A failed move clears bDelItem and removes the post
                                                 ' file, and the link below is still attempted.
-                                                If myObsalin.MoveToArchive("#" & CStr(DestId)) = 1 Then
+                                                If myObsalin.MoveToArchive("#" & DestId) = 1 Then
                                                     If bDebugMode Then dfile.WriteLine("Moved to archive ok")
                                                     ShowInfoMsg("OBSALIN", sObjShort, "Att: " & MyAtt.DisplayName)
                                                 Else
@@ -1643,7 +1643,7 @@ NEXT_INSERT_ATT:
                                                 ' was moved, so this links each attachment entry to
                                                 ' its mail entry; PostBoxId2 is the attachment entry
                                                 ' just moved.
-                                                AttachmentRes = myObsalin.AddLink(MainObjId, PostBoxId2)
+                                                TransferRes = myObsalin.AddLink(MainObjId, PostBoxId2)
                                             End If
                                         End If
                                     End If
