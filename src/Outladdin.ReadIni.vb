@@ -121,20 +121,20 @@ Partial Public Class Outladdin
         OBSALINReadBigIni(inifile, sLanguage, "OL_GetArchiveName", sObjTitle)
         ConfigFrm.GetArchiveName.Text = sObjTitle
         OBSALINReadBigIni(inifile, sLanguage, "OL_WrongArchive", OL_WrongArchive)
-        Dim sChkArchive = ""
+        Dim sRegValue = ""
 
         ' A non-empty per-user value decides alone. Any value other than "1" unchecks the box, and
         ' the machine value is read only when the per-user one is empty.
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "CheckArchive")
-        If sChkArchive <> "" Then
-            If sChkArchive = "1" Then
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "CheckArchive")
+        If sRegValue <> "" Then
+            If sRegValue = "1" Then
                 ConfigFrm.CheckArchive.CheckState = CheckState.Checked
             Else
                 ConfigFrm.CheckArchive.CheckState = CheckState.Unchecked
             End If
         Else
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "CheckArchive")
-            If sChkArchive = "1" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "CheckArchive")
+            If sRegValue = "1" Then
                 ConfigFrm.CheckArchive.CheckState = CheckState.Checked
             Else
                 ConfigFrm.CheckArchive.CheckState = CheckState.Unchecked
@@ -147,32 +147,32 @@ Partial Public Class Outladdin
 
         ' Only when neither key holds a target does the box get the localized inbox default.
         ' Otherwise its text is left as it is here.
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
-        If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
-            If sChkArchive = "" Then
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+        If sRegValue = "" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+            If sRegValue = "" Then
                 OBSALINReadBigIni(inifile, sLanguage, "OL_InboxDefault", sObjTitle)
                 ConfigFrm.AutoSaveBtnTarget.Text = sObjTitle
             End If
         End If
         ' Same rule as above for the send target, which falls back to the localized outbox
         ' default.
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSendTarget")
-        If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSendTarget")
-            If sChkArchive = "" Then
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSendTarget")
+        If sRegValue = "" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSendTarget")
+            If sRegValue = "" Then
                 OBSALINReadBigIni(inifile, sLanguage, "OL_OutboxDefault", sObjTitle)
 
                 ConfigFrm.AutoSendTarget.Text = sObjTitle
             End If
         End If
         ' This if statement is intensional written again, there can we set's which control save and sended target
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
         ' The sent-items box gets the outbox default, but it is keyed on the AutoSaveBtnTarget
         ' value, not on AutoSendTarget.
-        If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
-            If sChkArchive = "" Then
+        If sRegValue = "" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSaveBtnTarget")
+            If sRegValue = "" Then
                 OBSALINReadBigIni(inifile, sLanguage, "OL_OutboxDefault", sObjTitle)
 
                 ConfigFrm.AutoSaveBtnTargetSended.Text = sObjTitle
@@ -186,18 +186,18 @@ Partial Public Class Outladdin
             ' stands.
             If sUseUniCodeMsgFormat = "" Then sUseUniCodeMsgFormat = "0"
         End If
-        sChkArchive = ""
+        sRegValue = ""
         ' Same rule as CheckArchive: a non-empty per-user value wins, and only "1" checks the box.
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail")
-        If sChkArchive <> "" Then
-            If sChkArchive = "1" Then
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail")
+        If sRegValue <> "" Then
+            If sRegValue = "1" Then
                 ConfigFrm.ObsalinObjTypeMail.CheckState = CheckState.Checked
             Else
                 ConfigFrm.ObsalinObjTypeMail.CheckState = CheckState.Unchecked
             End If
         Else
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail")
-            If sChkArchive = "1" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "ObsalinObjTypeMail")
+            If sRegValue = "1" Then
                 ConfigFrm.ObsalinObjTypeMail.CheckState = CheckState.Checked
             Else
                 ConfigFrm.ObsalinObjTypeMail.CheckState = CheckState.Unchecked
@@ -222,12 +222,12 @@ Partial Public Class Outladdin
         Else
             MaxRecipientsCount = Val(sMaxRecipientsCount)
         End If
-        sChkArchive = ""
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments")
+        sRegValue = ""
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments")
         ' The prefix text box is enabled only while its checkbox is checked. Keep both set
         ' together on every branch.
-        If sChkArchive <> "" Then
-            If sChkArchive = "1" Then
+        If sRegValue <> "" Then
+            If sRegValue = "1" Then
                 ConfigFrm.cbAutoSavePrefix.CheckState = CheckState.Checked
                 ConfigFrm.AutoSavePrefix.Enabled = True
             Else
@@ -235,8 +235,8 @@ Partial Public Class Outladdin
                 ConfigFrm.AutoSavePrefix.Enabled = False
             End If
         Else
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments")
-            If sChkArchive = "1" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForAutosavedDocuments")
+            If sRegValue = "1" Then
                 ConfigFrm.cbAutoSavePrefix.CheckState = CheckState.Checked
                 ConfigFrm.AutoSavePrefix.Enabled = True
             Else
@@ -244,18 +244,18 @@ Partial Public Class Outladdin
                 ConfigFrm.AutoSavePrefix.Enabled = False
             End If
         End If
-        sChkArchive = ""
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSavePrefix")
-        If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSavePrefix")
+        sRegValue = ""
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "AutoSavePrefix")
+        If sRegValue = "" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "AutoSavePrefix")
         End If
         ' The autosave prefix has no default and stays empty when neither key holds one.
-        ConfigFrm.AutoSavePrefix.Text = sChkArchive
-        sChkArchive = ""
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments")
+        ConfigFrm.AutoSavePrefix.Text = sRegValue
+        sRegValue = ""
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments")
         ' Same pairing as the autosave prefix: the checkbox state drives ArchivedPrefix.Enabled.
-        If sChkArchive <> "" Then
-            If sChkArchive = "1" Then
+        If sRegValue <> "" Then
+            If sRegValue = "1" Then
                 ConfigFrm.cbSavedPrefix.CheckState = CheckState.Checked
                 ConfigFrm.ArchivedPrefix.Enabled = True
             Else
@@ -263,8 +263,8 @@ Partial Public Class Outladdin
                 ConfigFrm.ArchivedPrefix.Enabled = False
             End If
         Else
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments")
-            If sChkArchive = "1" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "SetPrefixForArchivedDocuments")
+            If sRegValue = "1" Then
                 ConfigFrm.cbSavedPrefix.CheckState = CheckState.Checked
                 ConfigFrm.ArchivedPrefix.Enabled = True
             Else
@@ -273,22 +273,22 @@ Partial Public Class Outladdin
             End If
 
         End If
-        sChkArchive = ""
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ArchivedPrefix")
-        If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "ArchivedPrefix")
+        sRegValue = ""
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "ArchivedPrefix")
+        If sRegValue = "" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "ArchivedPrefix")
         End If
         ' Unlike the autosave prefix, the archived prefix falls back to "[OBSALIN]" when neither
         ' key holds one.
-        If sChkArchive = "" Then sChkArchive = "[OBSALIN]"
-        ConfigFrm.ArchivedPrefix.Text = sChkArchive
-        sChkArchive = ""
-        sChkArchive = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "IgnoreAdditionalRecipients")
-        If sChkArchive = "" Then
-            sChkArchive = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "IgnoreAdditionalRecipients")
+        If sRegValue = "" Then sRegValue = "[OBSALIN]"
+        ConfigFrm.ArchivedPrefix.Text = sRegValue
+        sRegValue = ""
+        sRegValue = GetKeyValueEx(HKEY_CURRENT_USER, "Software\OBSALIN Digital\ELOoutl", "IgnoreAdditionalRecipients")
+        If sRegValue = "" Then
+            sRegValue = GetKeyValueEx(HKEY_LOCAL_MACHINE, "Software\OBSALIN Digital\ELOoutl", "IgnoreAdditionalRecipients")
         End If
         ' Only "1" checks the box. A non-empty per-user value hides the machine value.
-        If sChkArchive = "1" Then
+        If sRegValue = "1" Then
             ConfigFrm.IgnoreAdditionalRecipients.CheckState = CheckState.Checked
         Else
             ConfigFrm.IgnoreAdditionalRecipients.CheckState = CheckState.Unchecked
